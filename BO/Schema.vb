@@ -239,6 +239,12 @@ Friend Module Catalog
         Return names
     End Function
 
+    ''' <summary>Now without fractions of a second (Access rejects them in date parameters).</summary>
+    Friend Function NowToSecond() As DateTime
+        Dim n = DateTime.Now
+        Return New DateTime(n.Year, n.Month, n.Day, n.Hour, n.Minute, n.Second)
+    End Function
+
     ''' <summary>The binary picture columns, which stay out of property lists and baselines.</summary>
     Friend Function IsDiagramColumn(ByVal column As String) As Boolean
         Return column.Equals("Diagram", StringComparison.OrdinalIgnoreCase) OrElse column.StartsWith("Diagram_", StringComparison.OrdinalIgnoreCase)
