@@ -102,7 +102,7 @@ Public Class Schema
         Dim last = Scalar(cnString, "SELECT MAX([SortOrder]) FROM [Categories]")
         Execute(cnString, "INSERT INTO [Categories] ([Name], [SortOrder], [Version]) VALUES (@n, @s, 0)",
                 "@n", category, "@s", If(last Is Nothing OrElse IsDBNull(last), 1, CInt(last) + 1))
-        AddRelationship(category, category, "Comprises", "Comprised By")
+        InsertPair(category, category, "Comprises", "Comprised By")
         categoryCache = Nothing
     End Sub
 
@@ -167,11 +167,15 @@ Public Class Schema
         If CInt(Scalar(cnString, sqlCount, "@c", child, "@r", reverseName)) > 0 Then
             Throw New ArgumentException("'" & child & "' already has a relationship '" & reverseName & "'.")
         End If
+        InsertPair(category, child, forwardName, reverseName)
+        BumpVersion(cnString, category)
+        If child <> category Then BumpVersion(cnString, child)
+    End Sub
+
+    Private Sub InsertPair(ByVal category As String, ByVal child As String, ByVal forwardName As String, ByVal reverseName As String)
         Dim sql = "INSERT INTO [Relationships] ([Category], [Relationship], [Child], [Reverse]) VALUES (@c, @r, @k, @v)"
         Execute(cnString, sql, "@c", category, "@r", forwardName, "@k", child, "@v", reverseName)
         Execute(cnString, sql, "@c", child, "@r", reverseName, "@k", category, "@v", forwardName)
-        BumpVersion(cnString, category)
-        If child <> category Then BumpVersion(cnString, child)
     End Sub
 
     ''' <summary>Deletes the rows with that category and child, their partner rows and the links made through them.</summary>
