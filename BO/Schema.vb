@@ -178,12 +178,10 @@ Public Class Schema
         Execute(cnString, sql, "@c", child, "@r", reverseName, "@k", category, "@v", forwardName)
     End Sub
 
-    ''' <summary>Deletes the rows with that category and child, their partner rows and the links made through them.</summary>
+    ''' <summary>Deletes the rows with that category and child and their partner rows; the links stay.</summary>
     Public Sub DeleteRelationship(ByVal category As String, ByVal child As String)
         For Each r In LoadRelations(cnString, category).Where(Function(x) x.Child = child)
             Execute(cnString, "DELETE FROM [Relationships] WHERE ([Category] = @c AND [Relationship] = @r AND [Child] = @k) OR ([Category] = @k2 AND [Relationship] = @v AND [Child] = @c2)",
-                    "@c", r.Category, "@r", r.Relationship, "@k", r.Child, "@k2", r.Child, "@v", r.Reverse, "@c2", r.Category)
-            Execute(cnString, "DELETE FROM [Links] WHERE ([ParentCategory] = @c AND [Relationship] = @r AND [ChildCategory] = @k) OR ([ParentCategory] = @k2 AND [Relationship] = @v AND [ChildCategory] = @c2)",
                     "@c", r.Category, "@r", r.Relationship, "@k", r.Child, "@k2", r.Child, "@v", r.Reverse, "@c2", r.Category)
         Next
         BumpVersion(cnString, category)

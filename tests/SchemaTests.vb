@@ -100,7 +100,7 @@ Public Class SchemaTests
         s.DeleteRelationship("Function", "Component")
         Assert.Empty(s.dataSource.Select("(Category = 'Component' AND [Child] = 'Function') OR (Category = 'Function' AND [Child] = 'Component')"))
         Assert.Equal({"Comprises", "Comprised By", "Input"}, s.relations("Function").Keys)
-        Assert.Equal(1, TestRows.Count(cn, "Links"))
+        Assert.Equal(3, TestRows.Count(cn, "Links"))
         Assert.True(New myDatabase(cn).GetClassVersion("Component") > before)
     End Sub
 
