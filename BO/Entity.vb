@@ -166,12 +166,13 @@ Public Class Entity
 
     Public Sub Delete()
         Dim others = Table(cnString, "SELECT [ChildCategory] AS [Category] FROM [Links] WHERE [ParentCategory] = @c AND [ParentID] = @id " &
-                                     "UNION SELECT [ParentCategory] FROM [Links] WHERE [ChildCategory] = @c AND [ChildID] = @id", "@c", tableName, "@id", MyID)
+                                     "UNION SELECT [ParentCategory] FROM [Links] WHERE [ChildCategory] = @c2 AND [ChildID] = @id2", "@c", tableName, "@id", MyID, "@c2", tableName, "@id2", MyID)
         Using cn = Open(cnString)
-            For Each statement As String In {"DELETE FROM [" & tableName & "] WHERE [ID] = @id",
-                             "DELETE FROM [Links] WHERE ([ParentCategory] = @c AND [ParentID] = @id) OR ([ChildCategory] = @c AND [ChildID] = @id)",
-                             "DELETE FROM [DiagramLocks] WHERE [Category] = @c AND [EntityID] = @id"}
-                Using cmd = Command(cn, statement, "@c", tableName, "@id", MyID)
+            For Each cmd In {Command(cn, "DELETE FROM [" & tableName & "] WHERE [ID] = @id", "@id", MyID),
+                             Command(cn, "DELETE FROM [Links] WHERE ([ParentCategory] = @c AND [ParentID] = @id) OR ([ChildCategory] = @c2 AND [ChildID] = @id2)",
+                                     "@c", tableName, "@id", MyID, "@c2", tableName, "@id2", MyID),
+                             Command(cn, "DELETE FROM [DiagramLocks] WHERE [Category] = @c AND [EntityID] = @id", "@c", tableName, "@id", MyID)}
+                Using cmd
                     cmd.ExecuteNonQuery()
                 End Using
             Next
@@ -397,9 +398,9 @@ Public Class Entity
     Private Function Linked(ByVal r As RelationRow, ByVal id As Integer) As List(Of DataRow)
         Dim dt = Table(cnString, "SELECT t.[ID], t.[Number], t.[Name], l.[IsTrigger], l.[IsInterface] FROM [" & r.Child & "] AS t INNER JOIN (" &
                        "SELECT [ChildID] AS [OtherID], [IsTrigger], [IsInterface] FROM [Links] WHERE [ParentCategory] = @c AND [ParentID] = @id AND [Relationship] = @r AND [ChildCategory] = @k " &
-                       "UNION ALL SELECT [ParentID], [IsTrigger], [IsInterface] FROM [Links] WHERE [ChildCategory] = @c AND [ChildID] = @id AND [Relationship] = @v AND [ParentCategory] = @k" &
+                       "UNION ALL SELECT [ParentID], [IsTrigger], [IsInterface] FROM [Links] WHERE [ChildCategory] = @c2 AND [ChildID] = @id2 AND [Relationship] = @v AND [ParentCategory] = @k2" &
                        ") AS l ON t.[ID] = l.[OtherID]" & ByNumber,
-                       "@c", r.Category, "@id", id, "@r", r.Relationship, "@k", r.Child, "@v", r.Reverse)
+                       "@c", r.Category, "@id", id, "@r", r.Relationship, "@k", r.Child, "@c2", r.Category, "@id2", id, "@v", r.Reverse, "@k2", r.Child)
         Dim seen As New HashSet(Of Integer)
         Return dt.Rows.Cast(Of DataRow).Where(Function(d) seen.Add(CInt(d("ID")))).ToList()
     End Function
@@ -407,8 +408,9 @@ Public Class Entity
     ''' <summary>Deletes the links of row r between Me and other, stored from either end.</summary>
     Private Sub Unlink(ByVal r As RelationRow, ByVal otherID As Integer)
         Execute(cnString, "DELETE FROM [Links] WHERE ([ParentCategory] = @c AND [ParentID] = @me AND [Relationship] = @r AND [ChildCategory] = @k AND [ChildID] = @o) " &
-                          "OR ([ParentCategory] = @k AND [ParentID] = @o AND [Relationship] = @v AND [ChildCategory] = @c AND [ChildID] = @me)",
-                "@c", r.Category, "@me", MyID, "@r", r.Relationship, "@k", r.Child, "@o", otherID, "@v", r.Reverse)
+                          "OR ([ParentCategory] = @k2 AND [ParentID] = @o2 AND [Relationship] = @v AND [ChildCategory] = @c2 AND [ChildID] = @me2)",
+                "@c", r.Category, "@me", MyID, "@r", r.Relationship, "@k", r.Child, "@o", otherID,
+                "@k2", r.Child, "@o2", otherID, "@v", r.Reverse, "@c2", r.Category, "@me2", MyID)
         Changed(r)
     End Sub
 
@@ -422,8 +424,8 @@ Public Class Entity
 
     ''' <summary>Every hierarchy link of the category as (parent, child).</summary>
     Private Function HierarchyLinks() As List(Of Integer())
-        Return Table(cnString, "SELECT [ParentID], [ChildID] FROM [Links] WHERE [ParentCategory] = @c AND [ChildCategory] = @c AND [Relationship] = @r",
-                     "@c", tableName, "@r", Comprises).Rows.Cast(Of DataRow).Select(Function(d) New Integer() {CInt(d(0)), CInt(d(1))}).ToList()
+        Return Table(cnString, "SELECT [ParentID], [ChildID] FROM [Links] WHERE [ParentCategory] = @c AND [ChildCategory] = @c2 AND [Relationship] = @r",
+                     "@c", tableName, "@c2", tableName, "@r", Comprises).Rows.Cast(Of DataRow).Select(Function(d) New Integer() {CInt(d(0)), CInt(d(1))}).ToList()
     End Function
 
     ''' <summary>root and all its hierarchy descendants.</summary>
@@ -453,8 +455,8 @@ Public Class Entity
         Dim links = HierarchyLinks()
         If links.Any(Function(l) l(0) = parentID AndAlso l(1) = childID) Then Return LinkResult.Duplicate
         If Subtree(childID, links).Contains(parentID) Then Return LinkResult.Refused
-        Execute(cnString, "INSERT INTO [Links] ([ParentCategory], [ParentID], [Relationship], [ChildCategory], [ChildID]) VALUES (@c, @p, @r, @c, @ch)",
-                "@c", tableName, "@p", parentID, "@r", Comprises, "@ch", childID)
+        Execute(cnString, "INSERT INTO [Links] ([ParentCategory], [ParentID], [Relationship], [ChildCategory], [ChildID]) VALUES (@c, @p, @r, @c2, @ch)",
+                "@c", tableName, "@p", parentID, "@r", Comprises, "@c2", tableName, "@ch", childID)
         Changed(Hierarchy(Comprises))
         Return LinkResult.Added
     End Function

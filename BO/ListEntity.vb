@@ -10,12 +10,13 @@ Public Class ListEntity
         _listType = listType
         Me.cnString = cnString
         _version = ReadVersion(cnString, listType)
-        ' The category's hierarchy in one query: the parents of each item, as GetParents gives them.
+        ' The category's hierarchy in one query: the parents of each item, as GetParents gives them
+        ' (l.[ParentID], not t.[ID]: DataTable.Load would key on t.[ID] and merge the rows of one parent).
         Dim parents As New Dictionary(Of Integer, List(Of String()))
-        For Each r As DataRow In Table(cnString, "SELECT l.[ChildID], t.[Number], t.[Name], t.[ID] FROM [Links] AS l INNER JOIN [" & listType & "] AS t ON t.[ID] = l.[ParentID] " &
-                                                 "WHERE l.[ParentCategory] = @c AND l.[ChildCategory] = @c AND l.[Relationship] = @r " &
+        For Each r As DataRow In Table(cnString, "SELECT l.[ChildID], t.[Number], t.[Name], l.[ParentID] FROM [Links] AS l INNER JOIN [" & listType & "] AS t ON t.[ID] = l.[ParentID] " &
+                                                 "WHERE l.[ParentCategory] = @c AND l.[ChildCategory] = @c2 AND l.[Relationship] = @r " &
                                                  "ORDER BY t.[Number1], t.[Number2], t.[Number3], t.[Number4], t.[Number5], t.[Number6], t.[ID]",
-                                       "@c", listType, "@r", "Comprises").Rows
+                                       "@c", listType, "@c2", listType, "@r", "Comprises").Rows
             Dim child = Convert.ToInt32(r(0))
             If Not parents.ContainsKey(child) Then parents(child) = New List(Of String())
             If Not parents(child).Any(Function(p) p(2) = CStr(Convert.ToInt32(r(3)))) Then
