@@ -50,9 +50,20 @@ Friend Module Db
 
     Friend Function Table(ByVal cnString As String, ByVal sql As String, ByVal ParamArray args() As Object) As DataTable
         Using cn = Open(cnString), cmd = Command(cn, sql, args)
+            ' Rows are copied one by one: DataTable.Load would take a key column as the primary key
+            ' and merge the rows of a join (or of a later DataTable.Merge) that repeat it.
             Dim dt As New DataTable
             Using rd = cmd.ExecuteReader()
-                dt.Load(rd)
+                For i = 0 To rd.FieldCount - 1
+                    Dim name = rd.GetName(i)
+                    If dt.Columns.Contains(name) Then name &= CStr(i)
+                    dt.Columns.Add(name, rd.GetFieldType(i))
+                Next
+                Dim values(rd.FieldCount - 1) As Object
+                While rd.Read()
+                    rd.GetValues(values)
+                    dt.Rows.Add(values)
+                End While
             End Using
             Return dt
         End Using
