@@ -40,7 +40,7 @@ Module Main
                 Else
                     MsgBox("Unable to acquire a valid license.  Run Register.exe to obtain a license.", vbCritical, "Capability Architect - License Error")
                     Dim cmdPrompt2 As String = "register.exe"
-                    ElevatePrivileges(cmdPrompt2, Nothing)
+                    elevation.ElevatePrivileges(cmdPrompt2, Nothing)
                 End If
             End If
         Catch ex As Exception

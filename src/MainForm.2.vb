@@ -3,14 +3,14 @@ Imports System.Threading
 Partial Public Class MainForm
     Inherits System.Windows.Forms.Form
 
-    Dim capability As New ArrayList   '--array list of instantiated Capability objects presented in this window
-    Dim pollThread As Timer    '--tied to pollTimer method
+    Friend capability As New ArrayList   '--array list of instantiated Capability objects presented in this window
+    Friend pollThread As Timer    '--tied to pollTimer method
     Dim upg As New OCDb.BO.Upgrade(frmProjectSelect.projectName.cnString)
     Dim writePerm As System.Boolean = frmProjectSelect.projectName.writePerm
     Dim closePollThread As Boolean = False
     Dim safeToCloseMainForm As Boolean = True
     Dim thisDb As New OCDb.BO.myDatabase(frmProjectSelect.projectName.cnString)
-    Dim prefs As OCDb.BO.Preferences
+    Friend prefs As OCDb.BO.Preferences
     Dim schema As OCDb.BO.Schema
 
     Sub New(ByVal _license As String)

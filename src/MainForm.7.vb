@@ -446,7 +446,7 @@ Partial Public Class MainForm
 
     End Sub
 
-    Private Sub btnExcelSearch_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnExcelSQL.Click
+    Private Sub btnExcelSearch_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnExcelSearch.Click
         Dim objExcel As New ExcelExport(dgvSearch)
 
         Try

@@ -221,7 +221,6 @@ endFunction:
 
     Private Delegate Sub AddNewNodeDelegate(topNode As TreeNode, parentNumber As String, newNode As TreeNode)
     Private Delegate Sub InsertNodeDelegate(ByRef topNode As TreeNode, ByRef newNode As TreeNode, ByVal position As Integer)
-    Private Delegate Sub RenumberNodesDelegate(ByVal mySelectedNode As TreeNode)
     Private Delegate Sub RemoveNodeDelegate(ByRef parentNode As TreeNode, ByRef cls As ListEntity)
     Private Delegate Sub UpdateNodeDelegate(ByVal thisNode As TreeNode, ByVal properties As Dictionary(Of String, Object), ByVal topNode As TreeNode, ByVal parents As List(Of String()))
     Private Delegate Sub ChangeNodeIconDelegate(thisNode As TreeNode)

@@ -246,11 +246,11 @@ Imports OCDb.BO
 
             'draw related data items and connect with entity
             For Each dataItem In inputs
-                g.DrawLine(line_pen, rectangle.X + (rectangleWidth / 2), rectangle.Y + (rectangleHeight / 2), dataItem.X1 + (square / 2), dataItem.Y1 + (square / 2))
+                g.DrawLine(line_pen, CSng(rectangle.X + (rectangleWidth / 2)), CSng(rectangle.Y + (rectangleHeight / 2)), CSng(dataItem.X1 + (square / 2)), CSng(dataItem.Y1 + (square / 2)))
                 dataItem.Draw(g)
             Next
             For Each dataItem In outputs
-                g.DrawLine(line_pen, rectangle.X + (rectangleWidth / 2), rectangle.Y + (rectangleHeight / 2), dataItem.X1 + (square / 2), dataItem.Y1 + (square / 2))
+                g.DrawLine(line_pen, CSng(rectangle.X + (rectangleWidth / 2)), CSng(rectangle.Y + (rectangleHeight / 2)), CSng(dataItem.X1 + (square / 2)), CSng(dataItem.Y1 + (square / 2)))
                 dataItem.Draw(g)
             Next
 

@@ -112,7 +112,7 @@ Imports System.Runtime.Serialization.Formatters.Binary
     End Sub
 
 
-    Public Overrides Sub Cut(ByRef target As BO.EntityItem)
+    Public Overrides Sub Cut(ByRef target As EntityItem)
         Dim mBranch As Branch = FindBranch(target.Value, elements)
         Dim mEntityItem As EntityItem = Nothing
         Dim mConvert As Boolean = False
