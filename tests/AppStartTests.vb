@@ -2,6 +2,8 @@ Imports System.IO
 Imports System.Windows.Forms
 Imports OCDb.App
 
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>  ' the forms tests share Application.OpenForms and the Main module
+
 ''' <summary>The program's start behind the licence: the project dialog, then MainForm and its tree.</summary>
 Public Class AppStartTests
 
@@ -15,13 +17,16 @@ Public Class AppStartTests
         Return ps
     End Function
 
-    Private Shared Function ChooseSqlServer(ByVal cn As String) As ProjectSelect
+    Private Shared Function ChooseSqlServer(ByVal cn As String, Optional ByVal login As String = "") As ProjectSelect
         Dim parts = cn.Split(";"c).Select(Function(p) p.Split("="c)).ToDictionary(Function(p) p(0), Function(p) p(1))
         Return Choose(Sub(p)
                           p.rbnSQLServer.Checked = True
                           p.txtServer.Text = parts("Data Source")
                           p.txtDatabase.Text = parts("Initial Catalog")
-                          p.rbnWindowsLogin.Checked = True
+                          p.rbnWindowsLogin.Checked = login = ""
+                          p.rbnSqlLogin.Checked = login <> ""
+                          p.txtLogin.Text = login
+                          p.txtPassword.Text = "secret"
                       End Sub)
     End Function
 
@@ -46,7 +51,7 @@ Public Class AppStartTests
             If n.StartsWith("1.") Then item.SetComprisedBy(ids("1"))
         Next
         Dim prefs As New Preferences(cn, Environment.UserName)
-        prefs.diagramPath = Path.GetDirectoryName(Path.GetTempFileName())
+        prefs.diagramPath = Path.GetTempPath()
         prefs.architectureHeading = "Test Architecture"
 
         Main.frm = New MainForm("permanent")
@@ -62,15 +67,18 @@ Public Class AppStartTests
             Assert.Equal(0, root.Nodes(1).Nodes.Count)
         Finally
             Main.frm.Dispose()
+            Main.frmProjectSelect.Dispose()
         End Try
     End Sub
 
     <Fact>
     Public Sub ProjectSelectGivesTheProjectOfEachKind()
-        Dim sql = ChooseSqlServer(TestDb.NewProject())
+        Dim sql = ChooseSqlServer(TestDb.NewProject(), "planner")
         Assert.Equal(DialogResult.OK, sql.DialogResult)
         Assert.Equal("SQLServer", sql.projectName.dbType)
         Assert.Equal("proj", sql.projectName.DBName)
+        Assert.Equal("planner", sql.projectName.login)
+        Assert.Contains("User ID=planner", sql.projectName.cnString)
         Assert.True(sql.projectName.writePerm)
         Assert.Empty(New Schema(sql.projectName.cnString).categories)
 
@@ -84,11 +92,16 @@ Public Class AppStartTests
 
         Dim readOnlyFile As New FileInfo(file)
         readOnlyFile.IsReadOnly = True
-        Assert.False(ChooseAccess(file).projectName.writePerm)
+        Using readOnlyChoice = ChooseAccess(file)
+            Assert.False(readOnlyChoice.projectName.writePerm)
+        End Using
 
         Dim missing = ChooseAccess(file & ".missing")
         Assert.NotEqual(DialogResult.OK, missing.DialogResult)
         Assert.Null(missing.projectName)
+        For Each ps In {sql, access, missing}
+            ps.Dispose()
+        Next
     End Sub
 
 End Class
