@@ -508,7 +508,7 @@ Partial Public Class MainForm
                     ' This is only reached for a child node, whose Tag holds the entity ID and
                     ' whose parent Tag holds the relationship type.
                     rID = currentNode.Tag
-                    rType = currentNode.Parent.Tag
+                    rType = schema.GetChildMap(pType, currentNode.Parent.Tag)
                     For i = 0 To capability.Count - 1
                         If capability.Item(i) IsNot Nothing Then
                             If capability.Item(i).listType = rType Then
