@@ -209,8 +209,9 @@ Partial Public Class MainForm
 
     Private Sub treeCapability_KeyDown(sender As Object, e As Windows.Forms.KeyEventArgs) Handles treeCapability.KeyDown
         Try
-            ' Modifiers must equal Control exactly, so Ctrl+Shift+N does nothing.
-            If e.KeyCode = Keys.N AndAlso e.Modifiers = Keys.Control Then
+            ' Modifiers must equal Control exactly, so Ctrl+Shift+N does nothing. As with the menu's
+            ' Add Node, nothing is added without write permission.
+            If e.KeyCode = Keys.N AndAlso e.Modifiers = Keys.Control AndAlso writePerm Then
                 If Not treeCapability.SelectedNode.Parent Is Nothing Then
                     ' The new sibling goes directly after the selected node. The next line still
                     ' reads the old selection's Index, so Index + 1 is the new node.
@@ -348,7 +349,7 @@ Partial Public Class MainForm
             If IsNumeric(node.Parent.Tag) Then
                 currentEntity.DeleteComprisedByParent(CInt(node.Parent.Tag))
             End If
-            treeCapability.Nodes.Remove(node)
+            node.Remove()
             thisDb.SetClassVersion(currentEntity.properties("entityType"))
         Catch ex As Exception
             MsgBox("Error unlinking entity:" & ex.Message, MsgBoxStyle.Critical, "Error")

@@ -297,9 +297,10 @@ Partial Public Class MainForm
                         senderTreeView.Nodes.Add(dragNode)
                     Else
                         Try
+                            Dim moved As TreeNode = CType(dragNode.Clone, TreeNode)
                             If (e.KeyState And 8) = 8 Then   ' add node to targetNode when ctrl key pressed
                                 If GetCurrentObject(dragNode).ComprisedByParent(CType(targetNode.Tag, Integer)) Then
-                                    targetNode.Nodes.Add(CType(dragNode.Clone, TreeNode))
+                                    targetNode.Nodes.Add(moved)
                                     If IsNumeric(dragNode.Parent.Tag) Then
                                         GetCurrentObject(dragNode).DeleteComprisedByParent(CType(dragNode.Parent.Tag, Integer))
                                         GetCurrentObject(dragNode.Parent).RefreshLinks()
@@ -349,14 +350,16 @@ Partial Public Class MainForm
                                 ' Index i was read before anything was removed, and the clone is
                                 ' inserted before the original is dropped, so i + 1 still means
                                 ' "directly after targetNode" even when both nodes share a parent.
-                                targetNode.Parent.Nodes.Insert(i + 1, _
-                                   CType(dragNode.Clone, TreeNode))   ' insert below targetNode
+                                targetNode.Parent.Nodes.Insert(i + 1, moved)   ' insert below targetNode
                             End If
                             ' The clone has already been inserted and the database links updated,
                             ' so removing the original here completes the move. Any
                             ' DeleteComprisedByParent call that reads dragNode.Parent must run
                             ' before this line, while the node is still attached.
                             dragNode.Remove()
+                            ' The clone now stands for the moved item: it is the node shown and
+                            ' selected below.
+                            dragNode = moved
                             If prefs.autoNumber Then
                                 ' Renumbers the siblings at the drop position when the autoNumber
                                 ' preference is on.
