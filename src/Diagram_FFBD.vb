@@ -257,8 +257,8 @@ Public Class Diagram_FFBD
                         Next
                     Else
                         ' An input that nobody outputs still appears as a data item with no
-                        ' producer.
-                        mPicture.data.Add(ItemValue)
+                        ' producer, once.
+                        If Not mPicture.ContainsData(ItemValue) Then mPicture.data.Add(ItemValue)
                     End If
 
                 Next
@@ -390,7 +390,7 @@ Public Class Diagram_FFBD
                 ' SaveImage is only used to reach the shared Jpeg format. The file name is the
                 ' table name, picture type, "Fig" and the parent number joined together in the
                 ' preferences diagram folder.
-                GetControlImage(Me.picCanvas).Save(frm.prefs.diagramPath & "\" & parentObj.tablename & mPicture.pictureType & "Fig" & parentObj.properties.Item("Number") & ".jpg", SaveImage.Jpeg)
+                GetControlImage(Me.picCanvas).Save(IO.Path.Combine(frm.prefs.diagramPath, parentObj.tablename & mPicture.pictureType & "Fig" & parentObj.properties.Item("Number") & ".jpg"), SaveImage.Jpeg)
             End If
 
         Catch ex As Exception
@@ -813,7 +813,7 @@ Public Class Diagram_FFBD
         Dim parentObj As Entity = frm.GetCurrentObject(parentNode)
         Try
             mPicture.SelectedElement = Nothing
-            mPicture.SavePictureBinary(parentObj, "FFBD")
+            If writePerm Then mPicture.SavePictureBinary(parentObj, "FFBD")
 
         Catch E As Exception
             Throw E
@@ -843,8 +843,8 @@ Public Class Diagram_FFBD
             If resultLogic = MsgBoxResult.Ok Then
                 Dim parentObj As Entity = frm.GetCurrentObject(parentNode)
                 ' Removing the stored picture makes LoadDiagram take the no-diagram path and
-                ' rebuild the initial linear sequence.
-                mPicture.RemovePictureBinary(parentObj, "FFBD")
+                ' rebuild the initial linear sequence. Without write permission it stays stored.
+                If writePerm Then mPicture.RemovePictureBinary(parentObj, "FFBD")
                 mPicture = Nothing
                 mPicture = New Picture_FFBD(Me.Height, Me.Width, entityType, "FFBD")
                 LoadDiagram()

@@ -348,7 +348,7 @@ Partial Public Class MainForm
             If IsNumeric(node.Parent.Tag) Then
                 currentEntity.DeleteComprisedByParent(CInt(node.Parent.Tag))
             End If
-            treeCapability.Nodes.Remove(node)
+            node.Remove()   ' Mono's root collection removes only its own top-level nodes
             thisDb.SetClassVersion(currentEntity.properties("entityType"))
         Catch ex As Exception
             MsgBox("Error unlinking entity:" & ex.Message, MsgBoxStyle.Critical, "Error")
