@@ -280,6 +280,7 @@ Partial Public Class MainForm
                     Next frmIndex
                     ' The lists are cleared before reloading so entries are not duplicated.
                     capability.Clear()
+                    schema.Refresh()
                     CapabilityLoad()
                     refreshTree()
                     Me.Cursor = Cursors.Default
