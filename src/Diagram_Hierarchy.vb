@@ -370,7 +370,7 @@ Public Class Diagram_Hierarchy
             ' The file name joins the preferred diagram folder, the entity's table name, the
             ' picture type, "Fig" and the entity's Number property. Any failure shows the
             ' preferences hint, and the form still closes.
-            GetControlImage(picCanvas).Save(Main.frm.prefs.diagramPath & "\" & currParam.tablename & mPicture.pictureType & "Fig" & currParam.properties("Number") & ".jpg", System.Drawing.Imaging.ImageFormat.Jpeg)
+            GetControlImage(picCanvas).Save(Path.Combine(Main.frm.prefs.diagramPath, currParam.tablename & mPicture.pictureType & "Fig" & currParam.properties("Number") & ".jpg"), System.Drawing.Imaging.ImageFormat.Jpeg)
         Catch ex As Exception
             MessageBox.Show("Error saving diagram images." & vbCrLf &
                         "Check in 'Edit | Preferences' that you are saving the diagrams to a writeable directory.", "Save Error", MessageBoxButtons.OK, MessageBoxIcon.Error)

@@ -475,7 +475,7 @@ Public Class Diagram_Interface
             ' The file is written to the preferences diagram path as tablename + pictureType +
             ' "Fig" + Number + ".jpg" and is overwritten on every close. This runs even if the
             ' database save failed.
-            If writePerm Then GetControlImage(picCanvas).Save(Main.frm.prefs.diagramPath + "\" + parent.tablename + mPicture.pictureType + "Fig" & parent.properties("Number") & ".jpg", System.Drawing.Imaging.ImageFormat.Jpeg)
+            If writePerm Then GetControlImage(picCanvas).Save(IO.Path.Combine(Main.frm.prefs.diagramPath, parent.tablename + mPicture.pictureType + "Fig" & parent.properties("Number") & ".jpg"), System.Drawing.Imaging.ImageFormat.Jpeg)
         Catch
             MessageBox.Show("Error saving diagram images." & vbCrLf & "Check in 'Edit | Preferences' that you are saving the diagrams to a writeable directory.", "Save Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
