@@ -58,7 +58,7 @@ Partial Public Class MainForm
                 Dim diagramPath As String = frmProjectSelect.projectName.DBName
                 ' For Access, diagrams default to the folder holding the database file, e.g.
                 ' "C:\Data\org.mdb" gives "C:\Data".
-                prefs.diagramPath = diagramPath.Remove(diagramPath.LastIndexOf("\"c))
+                prefs.diagramPath = IO.Path.GetDirectoryName(diagramPath)
             ElseIf frmProjectSelect.projectName.dbType = "SQLServer" Then
                 MsgBox("Please select a folder in which to store your diagrams for this project.", MsgBoxStyle.Information, "Diagram Folder")
                 Dim frmPrefs As New PreferencesForm(prefs)
@@ -92,6 +92,8 @@ Partial Public Class MainForm
             refreshTree()
             Me.Cursor = Cursors.Default
             HelpProvider1.SetHelpNavigator(Me, HelpNavigator.TableOfContents)
+            ' Mono hands the viewer a relative help file name as it is; .NET finds it beside the program.
+            HelpProvider1.HelpNamespace = IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, HelpProvider1.HelpNamespace)
         Catch ex As Exception
             MsgBox("Error loading data: " & ex.Message, MsgBoxStyle.Critical)
         End Try

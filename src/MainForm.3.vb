@@ -176,7 +176,7 @@ Partial Public Class MainForm
             Me.Invoke(New InsertNodeDelegate(AddressOf InsertNode), New Object() {topNode, newNode, position})
         Else
 
-            topNode.Nodes.Insert(position, newNode)
+            topNode.Nodes.Insert(Math.Min(position, topNode.Nodes.Count), newNode)   ' Mono's Insert throws past the end
 
         End If
     End Sub

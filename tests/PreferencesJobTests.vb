@@ -1,0 +1,206 @@
+Imports System.IO
+Imports System.Windows.Forms
+Imports OCDb.App
+
+''' <summary>Edit > Preferences, the diagram folder on first open, and polling for other clients' changes.</summary>
+Public Class PreferencesJobTests
+
+    ''' <summary>The tree under the first category as "number: name" lines, indented two spaces a level.</summary>
+    Private Shared Function Tree(ByVal frm As MainForm) As String()
+        Dim lines As New List(Of String)
+        Dim walk As Action(Of TreeNodeCollection, String) = Sub(nodes, indent)
+                                                                For Each n As TreeNode In nodes
+                                                                    lines.Add(indent & n.Text)
+                                                                    walk(n.Nodes, indent & "  ")
+                                                                Next
+                                                            End Sub
+        walk(frm.treeCapability.Nodes(0).Nodes(0).Nodes, "")
+        Return lines.ToArray()
+    End Function
+
+    Private Shared Function Item(ByVal cn As String, ByVal id As Integer) As Entity
+        Dim e As New Entity(New Dictionary(Of String, Object) From {{"entityType", "Capability"}, {"ID", id}}, cn)
+        e.RefreshProperties()
+        Return e
+    End Function
+
+    ''' <summary>A SQL Server project with items 1, 1.1, 1.2, 2, 3 and polling saved on, MainForm shown on it.</summary>
+    Private Shared Function PollingProject(ByVal interval As Integer, ByRef ids As Dictionary(Of String, Integer)) As String
+        Dim cn = TestApp.OpenProject(True, "Capability")
+        ids = TestApp.AddItems(cn, "Capability", "1", "1.1", "1.2", "2", "3")
+        With New Preferences(cn, Environment.UserName)
+            .polling = True
+            .pollingInterval = interval
+        End With
+        Return cn
+    End Function
+
+    Friend Shared Sub CloseForm(ByVal frm As MainForm)
+        If frm.pollThread IsNot Nothing Then frm.pollThread.Dispose()
+        frm.Dispose()
+    End Sub
+
+    Friend Shared Sub Pump(ByVal milliseconds As Integer, Optional ByVal until As Func(Of Boolean) = Nothing)
+        Dim watch = Stopwatch.StartNew()
+        Do While watch.ElapsedMilliseconds < milliseconds AndAlso (until Is Nothing OrElse Not until())
+            Application.DoEvents()
+            Threading.Thread.Sleep(20)
+        Loop
+    End Sub
+
+    <Fact>
+    Public Sub PreferencesShowsTheSavedValuesAndTheNextOpenHasTheChanges()
+        Dim cn = TestApp.OpenProject(True, "Capability")
+        Dim folder = New Preferences(cn, Environment.UserName).diagramPath
+        Dim picked = Path.Combine(folder, "picked")
+        Directory.CreateDirectory(picked)
+        Dim frm = TestApp.ShowMainForm()
+        Try
+            Dim shown As String = Nothing
+            Dim texts = Dialogs.Answering(DialogResult.OK, Sub() frm.OCDbPreferencesToolStripMenuItem.PerformClick(),
+                                          Sub(f)
+                                              Dim p = CType(f, PreferencesForm)
+                                              shown = String.Join("|", p.txtDiagrams.Text, p.txtArchitecture.Text, p.chkAutonumber.Checked, p.chkPolling.Checked, p.chkPolling.Enabled, p.numPollInterval.Value)
+                                              p.txtArchitecture.Text = "Systems"
+                                              p.chkAutonumber.Checked = True
+                                              p.numPollInterval.Value = 1800
+                                              p.chkPolling.Checked = True
+                                              p.OK_Button.PerformClick()
+                                          End Sub)
+            Assert.Equal({"Preferences"}, texts)
+            Assert.Equal(folder & "|Architecture|False|False|True|30", shown)
+            Assert.NotNull(frm.pollThread)
+
+            ' Browse puts the chosen folder in the box; OK keeps it.
+            Using p As New PreferencesForm(frm.prefs)
+                p.Show()
+                p.dlgFolder.SelectedPath = picked
+                Assert.Equal({"Browse For Folder"}, Dialogs.Answering(DialogResult.OK, Sub() p.btnBrowse.PerformClick()))
+                Assert.Equal(picked, p.txtDiagrams.Text)
+                p.OK_Button.PerformClick()
+            End Using
+        Finally
+            CloseForm(frm)
+        End Try
+
+        frm = TestApp.ShowMainForm()
+        Try
+            Assert.Equal("Systems", frm.treeCapability.Nodes(0).Text)
+            Assert.Equal({picked, "True", "True", "1800"}, {frm.prefs.diagramPath, CStr(frm.prefs.autoNumber), CStr(frm.prefs.polling), CStr(frm.prefs.pollingInterval)})
+            Assert.NotNull(frm.pollThread)
+        Finally
+            CloseForm(frm)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub AccessProjectTakesTheFolderOfItsFileAndHasNoPolling()
+        Dim file = TestDb.NewAccessProject().Split({"Data Source="}, StringSplitOptions.None)(1)
+        Main.frmProjectSelect = New ProjectSelect
+        Main.frmProjectSelect.Show()
+        Main.frmProjectSelect.rbnAccess.Checked = True
+        Main.frmProjectSelect.txtAccessPath.Text = file
+        Main.frmProjectSelect.btnOK.PerformClick()
+        Main.frmProjectSelect.Hide()
+        Dim frm = TestApp.ShowMainForm()
+        Try
+            Assert.Equal(Path.GetDirectoryName(file), frm.prefs.diagramPath)
+            Assert.Equal(Path.GetDirectoryName(file), New Preferences(Main.frmProjectSelect.projectName.cnString, Nothing).diagramPath)
+            Assert.Equal("Capability Architect:  " & file, frm.Text)
+            Dim enabled As String = Nothing
+            Dialogs.Answering(DialogResult.Cancel, Sub() frm.OCDbPreferencesToolStripMenuItem.PerformClick(),
+                              Sub(f) enabled = CType(f, PreferencesForm).chkPolling.Enabled & "|" & CType(f, PreferencesForm).numPollInterval.Enabled)
+            Assert.Equal("False|False", enabled)
+        Finally
+            CloseForm(frm)
+            Main.frmProjectSelect.Dispose()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub SqlServerProjectWithoutFolderAsksForOne()
+        Dim cn = TestApp.OpenProject(True, "Capability")
+        Dim prefs As New Preferences(cn, Environment.UserName)
+        Dim folder = Path.Combine(prefs.diagramPath, "asked")
+        prefs.diagramPath = ""
+        Dim frm As MainForm = Nothing
+        Dim texts = Dialogs.Answering(DialogResult.OK, Sub() frm = TestApp.ShowMainForm(),
+                                      Sub(f)
+                                          Dim p = TryCast(f, PreferencesForm)
+                                          If p Is Nothing Then Return
+                                          p.txtDiagrams.Text = folder
+                                          p.OK_Button.PerformClick()
+                                      End Sub)
+        CloseForm(frm)
+        Assert.Equal({"Please select a folder in which to store your diagrams for this project.", "Preferences"}, texts)
+        Assert.True(Directory.Exists(folder))
+        Assert.Equal(folder, New Preferences(cn, Environment.UserName).diagramPath)
+
+        ' A folder that cannot be created (its parent is a file) is reported, then the dialog opens.
+        prefs.diagramPath = Path.Combine(Path.GetTempFileName(), "diagrams")
+        texts = Dialogs.Answering(DialogResult.Cancel, Sub() frm = TestApp.ShowMainForm())
+        CloseForm(frm)
+        Assert.Equal({"Could not create the directory specified in Edit | Preferences | Diagrams.  Please check that the directory is valid.", "Preferences"}, texts)
+    End Sub
+
+    <Fact>
+    Public Sub PollShowsAnotherClientsChangesInTheTree()
+        Dim ids As Dictionary(Of String, Integer) = Nothing
+        Dim cn = PollingProject(1800, ids)
+        Dim frm = TestApp.ShowMainForm()
+        Try
+            frm.treeCapability.SelectedNode = frm.treeCapability.Nodes(0).Nodes(0).Nodes(0)
+            ' Another client: a new item and a new child, a rename, a renumber, a delete, a second parent.
+            TestApp.AddItems(cn, "Capability", "4")
+            Dim child As New Entity(New Dictionary(Of String, Object) From {{"entityType", "Capability"}, {"Number", "1.3"}, {"Name", "Item 1.3"}, {"Description", ""}}, cn)
+            child.CreateRecord()
+            child.SetComprisedBy(ids("1"))
+            Item(cn, ids("2")).UpdateRecord(New Dictionary(Of String, Object) From {{"Number", "2"}, {"Name", "Renamed"}})
+            Item(cn, ids("1.2")).UpdateRecord(New Dictionary(Of String, Object) From {{"Number", "1.4"}, {"Name", "Item 1.2"}})
+            Item(cn, ids("3")).Delete()
+            Item(cn, ids("1.1")).SetComprisedBy(ids("2"))
+            Assert.Empty(Dialogs.Answering(DialogResult.OK, Sub() frm.PollTimer(Nothing)))
+            Assert.Equal({"1: Item 1", "  1.1: Item 1.1", "  1.3: Item 1.3", "  1.4: Item 1.2", "2: Renamed", "  1.1: Item 1.1", "4: Item 4"}, Tree(frm))
+
+            ' Unlinked from one of its parents, the item leaves that place only.
+            Item(cn, ids("1.1")).DeleteComprisedByParent(ids("1"))
+            Assert.Empty(Dialogs.Answering(DialogResult.OK, Sub() frm.PollTimer(Nothing)))
+            Assert.Equal({"1: Item 1", "  1.3: Item 1.3", "  1.4: Item 1.2", "2: Renamed", "  1.1: Item 1.1", "4: Item 4"}, Tree(frm))
+        Finally
+            CloseForm(frm)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub PollingTurnedOffStopsAndTurnedOnResumes()
+        Dim ids As Dictionary(Of String, Integer) = Nothing
+        Dim cn = PollingProject(1, ids)
+        Dim frm = TestApp.ShowMainForm()
+        Try
+            frm.treeCapability.SelectedNode = frm.treeCapability.Nodes(0).Nodes(0).Nodes(0)
+            Dim polling = Sub(onOff As Boolean)
+                              Using p As New PreferencesForm(frm.prefs)
+                                  p.Show()
+                                  p.chkPolling.Checked = onOff
+                              End Using
+                          End Sub
+            Dim shows = Function(text As String) Tree(frm).Contains(text)
+            TestApp.AddItems(cn, "Capability", "4")
+            Pump(3000, Function() shows("4: Item 4"))
+            Assert.True(shows("4: Item 4"))
+
+            polling(False)
+            TestApp.AddItems(cn, "Capability", "5")
+            Pump(2500)
+            Assert.False(shows("5: Item 5"))
+            Assert.False(New Preferences(cn, Environment.UserName).polling)
+
+            polling(True)
+            Pump(3000, Function() shows("5: Item 5"))
+            Assert.True(shows("5: Item 5"))
+        Finally
+            CloseForm(frm)
+        End Try
+    End Sub
+
+End Class
