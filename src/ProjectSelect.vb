@@ -1,6 +1,3 @@
-Imports System.Configuration
-Imports System.Data.Common
-
 Public Class ProjectSelect
     ' Read by the rest of the program for the whole session; set before the dialog returns OK.
     Public projectName As ProjectInfo
@@ -50,19 +47,11 @@ Public Class ProjectSelect
         End If
         '--the project is taken only when its database opens
         Try
-            Dim isAccess = info.dbType = "Access"
-            Dim provider = ConfigurationManager.AppSettings(If(isAccess, "AccessProvider", "SQLServerProvider"))
-            If String.IsNullOrEmpty(provider) Then provider = If(isAccess, "System.Data.OleDb", "System.Data.SqlClient")
-            Using cn As DbConnection = DbProviderFactories.GetFactory(provider).CreateConnection()
-                cn.ConnectionString = info.cnString
-                cn.Open()
-                If Not isAccess Then
-                    Using cmd = cn.CreateCommand()
-                        cmd.CommandText = "SELECT HAS_PERMS_BY_NAME(NULL, 'DATABASE', 'UPDATE')"
-                        info.writePerm = CInt(cmd.ExecuteScalar()) = 1
-                    End Using
-                End If
-            End Using
+            If info.dbType = "Access" Then
+                OCDb.BO.Db.Open(info.cnString).Dispose()
+            Else
+                info.writePerm = CInt(OCDb.BO.Db.Scalar(info.cnString, "SELECT HAS_PERMS_BY_NAME(NULL, 'DATABASE', 'UPDATE')")) = 1
+            End If
         Catch ex As Exception
             lblStatus.Text = "The database could not be opened: " & ex.Message
             Return
