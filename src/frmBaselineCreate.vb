@@ -29,7 +29,7 @@ Public Class frmBaselineCreate
 		Me.Close()
 	End Sub
 
-	Private Sub txtBaselineName_TextChanged(sender As Object, e As EventArgs) Handles txtBaselineName.TextChanged
+	Private Sub txtBaselineName_TextChanged(sender As Object, e As EventArgs) Handles txtBaselineName.TextChanged, cmbCategory.SelectedValueChanged
 		Dim userName As String = txtBaselineName.Text.Replace(" ", "_")
 		' Only spaces are replaced, so a category "Cost" with typed "my data" gives
 		' "Baseline_Cost_my_data".

@@ -45,19 +45,20 @@ Public Class BaselineJobTests
                                              QueryJobTests.Choose(create.cmbCategory, "Requirement")
                                              enabledAfter = create.txtBaselineName.Enabled
                                              create.txtBaselineName.Text = "first cut"
+                                             QueryJobTests.Choose(create.cmbCategory, "Function")
                                              label = create.lblBaselineName.Text
                                              create.OK_Button.PerformClick()
                                          End Sub)
             Assert.Single(seen)
             Assert.False(enabledBefore)
             Assert.True(enabledAfter)
-            Assert.Equal("Baseline_Requirement_first_cut", label)
-            Assert.Equal({"1|1|Item 1", "2|1.1|Item 1.1", "3|2|Item 2"}, Read(cn, label, "ID, Number, Name"))
+            Assert.Equal("Baseline_Function_first_cut", label)
+            Assert.Equal({"1|1|Item 1", "2|2|Item 2"}, Read(cn, label, "ID, Number, Name"))
 
             ' The same name again: the database's message, and the dialog still closes.
             Using again As New frmBaselineCreate
                 again.Show()
-                QueryJobTests.Choose(again.cmbCategory, "Requirement")
+                QueryJobTests.Choose(again.cmbCategory, "Function")
                 again.txtBaselineName.Text = "first cut"
                 seen = Dialogs.Answering(DialogResult.OK, Sub() again.OK_Button.PerformClick())
                 Assert.Contains("already exists", Assert.Single(seen))
@@ -73,11 +74,14 @@ Public Class BaselineJobTests
         Dim cn As String = Nothing
         Setup(cn)
         Using main = TestApp.ShowMainForm(), form = Opened(Of frmBaselineCreateAllocated)(main.CreateAllocatedBaselineToolStripMenuItem)
-            QueryJobTests.Choose(form.cmbParentCategory, "Requirement")
+            QueryJobTests.Choose(form.cmbParentCategory, "Function")
             Assert.False(form.txtBaselineName.Enabled)
-            QueryJobTests.Choose(form.cmbChildCategory, "Function")
+            QueryJobTests.Choose(form.cmbChildCategory, "Requirement")
             Assert.True(form.txtBaselineName.Enabled)
             form.txtBaselineName.Text = "v 1"
+            QueryJobTests.Choose(form.cmbParentCategory, "Requirement")
+            Assert.Equal("Baseline_Allocated_Requirement_Requirement_v_1", form.lblBaselineName.Text)
+            QueryJobTests.Choose(form.cmbChildCategory, "Function")
             Assert.Equal("Baseline_Allocated_Requirement_Function_v_1", form.lblBaselineName.Text)
             Assert.Empty(Dialogs.Answering(DialogResult.OK, Sub() form.OK_Button.PerformClick()))
             Assert.False(form.Visible)
