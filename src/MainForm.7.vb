@@ -308,6 +308,7 @@ Partial Public Class MainForm
                 If dtSearch.Rows.Count > 0 Then
 
                     dgvSearch.DataSource = Nothing
+                    dgvSearch.Columns.Clear()
 
                     dgvSearch.ColumnCount = dtSearch.Columns.Count
 

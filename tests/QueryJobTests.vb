@@ -69,6 +69,10 @@ Public Class QueryJobTests
             frm.btnSearch.PerformClick()
             Assert.Empty(Rows(frm.dgvSearch))
             Assert.Equal("No Results Found", frm.dgvSearch.Columns(0).HeaderText)
+            ' A match after no match labels the first column Category again (issue 22).
+            frm.txtSearchTerm.Text = "2"
+            frm.btnSearch.PerformClick()
+            Assert.Equal("Category" & vbTab & "ID" & vbTab & "Number" & vbTab & "Name" & vbTab & "Description", Export(frm.btnExcelSearch, xls, DialogResult.OK)(0))
         Finally
             frm.Dispose()
         End Try
