@@ -275,6 +275,7 @@ Public Class Entity
     End Sub
 
     Public Sub UpdateRelationship(ByVal key As String, ByVal otherProperties As Dictionary(Of String, Object))
+        RefreshLinks()
         Try
             If Not rels.ContainsKey(key) Then rels(key) = New List(Of Dictionary(Of String, Object))
             If Not rels(key).Any(Function(d) SameID(d, otherProperties("ID"))) Then rels(key).Add(otherProperties)
@@ -283,6 +284,7 @@ Public Class Entity
     End Sub
 
     Public Sub RemoveRelationship(ByVal key As String, ByVal otherID As Object)
+        RefreshLinks()
         Try
             If rels.ContainsKey(key) Then rels(key).RemoveAll(Function(d) SameID(d, otherID))
         Catch

@@ -120,7 +120,7 @@ Partial Public Class MainForm
                             If capability.Item(i).listType = list Then
                                 For j As Integer = 0 To (capability.Item(i).Count - 1)
                                     If (capability.Item(i)(j).properties("ID") = relationId) Then
-                                        capability.Item(i)(j).RemoveRelationship(If(parentType = "Input" Or parentType = "Output", parentType, obj.tableName), obj.properties("ID"))
+                                        capability.Item(i)(j).RemoveRelationship(parentType, obj.properties("ID"))
                                         obj.RemoveRelationship(parentType, relationId)
                                     End If
                                 Next

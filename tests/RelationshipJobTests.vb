@@ -10,7 +10,8 @@ Public Class RelationshipJobTests
     Private fn, sy, di As Dictionary(Of String, Integer)
 
     ''' <summary>Function "Performs" / System "Performed By", Function Input and Output to DataItem,
-    ''' a category Other without relationships; Function 1 performed by System 1 with input DataItem 1.</summary>
+    ''' a category Other without relationships; Function 1 performed by System 1 with input DataItem 1;
+    ''' Function 2 alone.</summary>
     Private Function Open(ByVal writePerm As Boolean) As MainForm
         cn = TestApp.OpenProject(writePerm, "Function", "System", "DataItem", "Other")
         Dim s As New Schema(cn)
@@ -18,7 +19,7 @@ Public Class RelationshipJobTests
         s.AddRelationship("Function", "DataItem", "Input", "Input To")
         s.AddRelationship("Function", "DataItem", "Output", "Output From")
         s.DeleteRelationship("Other", "Other")
-        fn = TestApp.AddItems(cn, "Function", "1")
+        fn = TestApp.AddItems(cn, "Function", "1", "2")
         sy = TestApp.AddItems(cn, "System", "1", "2")
         di = TestApp.AddItems(cn, "DataItem", "1", "2")
         TestApp.AddItems(cn, "Other", "1")
@@ -97,9 +98,11 @@ Public Class RelationshipJobTests
         Try
             SelectItem(f, 1, 1)
             SelectItem(f, 2, 1)
+            SelectItem(f, 0, 1)
             SelectItem(f, 0, 0)
             LinkChoice(f, "Performs", 1)
             LinkChoice(f, "Output", 1)
+            LinkChoice(f, "Comprises", 1)
             Assert.Equal({"1: Item 1", "2: Item 2"}, Texts(Rel(f, "Performs").Nodes))
             Assert.Equal({"2: Item 2"}, Texts(Rel(f, "Output").Nodes))
             Assert.Equal({2, 1}, {Links("Performs"), Links("Output")})
@@ -108,6 +111,8 @@ Public Class RelationshipJobTests
             Assert.Equal({"1: Item 1"}, Texts(Rel(f, "Performed By").Nodes))
             SelectItem(f, 2, 1)
             Assert.Equal({"1: Item 1"}, Texts(Rel(f, "Output From").Nodes))
+            SelectItem(f, 0, 1)
+            Assert.Equal({"1: Item 1"}, Texts(Rel(f, "Comprised By").Nodes))
             SelectItem(f, 0, 0)
             Assert.Equal({"1: Item 1", "2: Item 2"}, Texts(Rel(f, "Performs").Nodes))
         Finally
@@ -119,10 +124,12 @@ Public Class RelationshipJobTests
     Public Sub DoubleClickingALinkedItemUnlinksBothItems()
         Dim f = Open(True)
         Try
+            TestRows.Link(cn, "Function", fn("1"), "Comprises", "Function", fn("2"))
             SelectItem(f, 1, 0)
             SelectItem(f, 2, 0)
+            SelectItem(f, 0, 1)
             SelectItem(f, 0, 0)
-            For Each r In {"Performs", "Input"}
+            For Each r In {"Performs", "Input", "Comprises"}
                 Tree(f, "treeRel").SelectedNode = Rel(f, r).Nodes(0)
                 DoubleClick(Tree(f, "treeRel"))
                 Assert.Empty(Rel(f, r).Nodes)
@@ -133,6 +140,8 @@ Public Class RelationshipJobTests
             Assert.Empty(Rel(f, "Performed By").Nodes)
             SelectItem(f, 2, 0)
             Assert.Empty(Rel(f, "Input To").Nodes)
+            SelectItem(f, 0, 1)
+            Assert.Empty(Rel(f, "Comprised By").Nodes)
         Finally
             f.Dispose()
         End Try
