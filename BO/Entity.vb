@@ -276,19 +276,10 @@ Public Class Entity
 
     Public Sub UpdateRelationship(ByVal key As String, ByVal otherProperties As Dictionary(Of String, Object))
         RefreshLinks()
-        Try
-            If Not rels.ContainsKey(key) Then rels(key) = New List(Of Dictionary(Of String, Object))
-            If Not rels(key).Any(Function(d) SameID(d, otherProperties("ID"))) Then rels(key).Add(otherProperties)
-        Catch
-        End Try
     End Sub
 
     Public Sub RemoveRelationship(ByVal key As String, ByVal otherID As Object)
         RefreshLinks()
-        Try
-            If rels.ContainsKey(key) Then rels(key).RemoveAll(Function(d) SameID(d, otherID))
-        Catch
-        End Try
     End Sub
 
     Public Function hasDiagram(ByVal diagramType As String) As Boolean
@@ -365,10 +356,6 @@ Public Class Entity
             result(i) = If(i < parts.Length, CObj(Integer.Parse(parts(i))), DBNull.Value)
         Next
         Return result
-    End Function
-
-    Private Shared Function SameID(ByVal d As Dictionary(Of String, Object), ByVal id As Object) As Boolean
-        Return d.ContainsKey("ID") AndAlso Convert.ToInt32(d("ID")) = Convert.ToInt32(id)
     End Function
 
     Private Shared Function ItemRow(ByVal d As DataRow) As String()

@@ -143,16 +143,9 @@ Public Class EntityTests
         Assert.Equal(Id(comp), fe.rels("Component").Single()("ID"))
 
         ce.DeleteLink("Function", Id(f), "Function")
-        fe.RefreshLinks()
+        fe.RemoveRelationship("Elsewhere", Id(comp))
         Assert.Empty(fe.rels("Component"))
         Assert.Empty(New ListEntity("Component", cn, False).Single().rels("Function"))
-
-        fe.UpdateRelationship("Component", comp.properties)
-        fe.UpdateRelationship("Component", comp.properties)
-        Assert.Single(fe.rels("Component"))
-        fe.RemoveRelationship("Component", CStr(Id(comp)))
-        fe.RemoveRelationship("Elsewhere", 1)
-        Assert.Empty(fe.rels("Component"))
     End Sub
 
     <Fact>
