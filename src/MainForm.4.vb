@@ -90,10 +90,10 @@ Partial Public Class MainForm
                             nodeNumber = treeCapability.SelectedNode.Parent.Nodes.Count
                         End If
                     Else
-                        ' The number is built from the parent's number prefix and the child count,
-                        ' which already includes this new node. For a parent "2.3: Power" whose
-                        ' third child this is, the number is "2.3.3".
-                        nodeNumber = plist(0) & "." & treeCapability.SelectedNode.Parent.Nodes.Count
+                        ' The number is built from the parent record's number (its label shows the ID
+                        ' with Show UID on) and the child count, which already includes this new node.
+                        ' For a parent "2.3: Power" whose third child this is, the number is "2.3.3".
+                        nodeNumber = GetCurrentObject(treeCapability.SelectedNode.Parent).properties("Number") & "." & treeCapability.SelectedNode.Parent.Nodes.Count
                     End If
                     objProps.Add("Number", nodeNumber)
                     objProps.Add("Name", e.Label)
@@ -465,14 +465,14 @@ Partial Public Class MainForm
         If Me.InvokeRequired Then
             Me.Invoke(New RenumberNodesDelegate(AddressOf RenumberNodes), mySelectedNode)
         Else
-            Dim entityCat As String, lst_prop() As String, catIndex As Integer
+            Dim entityCat As String, catIndex As Integer
             Try
                 If Not mySelectedNode.Parent Is Nothing Then
                     If Not mySelectedNode.Parent.Parent Is Nothing Then
                         entityCat = GetCurrentObject(mySelectedNode).properties("entityType")
-                        ' The prefix is the number before the colon; for "2.3: Power" it is "2.3".
-                        lst_prop = Split(mySelectedNode.Text, ":")
-                        RenumberRecursive(mySelectedNode, lst_prop(0), entityCat)
+                        ' The prefix is the record's number, not the label's text before the colon
+                        ' (the ID with Show UID on); for "2.3: Power" it is "2.3".
+                        RenumberRecursive(mySelectedNode, GetCurrentObject(mySelectedNode).properties("Number"), entityCat)
                     Else
                         entityCat = mySelectedNode.Tag
                         ' A category node has no number of its own, so "Null" is passed as the

@@ -137,6 +137,17 @@ Public Class TreeJobTests
             Assert.Equal(10, Rows().Length)
             TypeLabel(t, "Named")
             Assert.Equal({"1.1: Named"}, Children(Node(f, "1: Item 1")))
+
+            ' With Show UID on the labels read "ID: Name", yet the numbers come from the records.
+            f.ShowUIDToolStripMenuItem.PerformClick()
+            t.SelectedNode = Node(f, ids("2.3") & ": Item 2.3")
+            Click(f.addNode)
+            TypeLabel(t, "Uid")
+            t.SelectedNode = Node(f, ids("2.3.1") & ": Item 2.3.1")
+            PressCtrlN(t)
+            TypeLabel(t, "Key")
+            Assert.Contains("2.3.4: Uid", Rows())
+            Assert.Contains("2.3.5: Key", Rows())
         Finally
             f.Dispose()
         End Try
@@ -207,6 +218,11 @@ Public Class TreeJobTests
         Dim f = Open(True, "1", "2", "2.1", "2.5", "2.5.3", "2.9", "4", "4.2")
         Try
             Dim t = f.treeCapability
+            f.ShowUIDToolStripMenuItem.PerformClick()
+            t.SelectedNode = Node(f, ids("4") & ": Item 4")
+            Click(f.renumberNode)
+            Assert.Contains("4.1: Item 4.2", Rows())
+            f.ShowUIDToolStripMenuItem.PerformClick()
             t.SelectedNode = Node(f, "2: Item 2")
             Click(f.renumberNode)
             Assert.Equal({"2.1: Item 2.1", "2.2: Item 2.5", "2.3: Item 2.9"}, Children(Node(f, "2: Item 2")))
