@@ -467,7 +467,7 @@ Public Class Diagram_FFBD
                         For Each tn As TreeNode In children
                             If tn.Tag = CType(mPicture.SelectedElement.Value, PicEntity).nodeTag Then
                                 frm.DeleteEntity(tn)  ' Might not want to delete entity from database!
-                                mPicture.Delete(mPicture.SelectedElement)
+                                If Not children.Contains(tn) Then mPicture.Delete(mPicture.SelectedElement) ' kept after Cancel
                                 Exit For
                             End If
                         Next
@@ -548,6 +548,7 @@ Public Class Diagram_FFBD
                     ' The new record's ID must be in the dictionary before the picture entity and
                     ' the tree node are built from it.
                     formDic.Add("ID", frm.CreateListItemFromDiagram(formDic, CType(parentNode.Tag, String)))
+                    If formDic.Item("ID") = 0 Then Exit Sub ' creation failed and was reported
                     PicEntityItem = New PicEntity(mPicture.firstBranch, 0, 0, entityType, formDic.Item("Number") & ":" & formDic.Item("Name"), formDic.Item("ID"))
                     mPicture.Add(PicEntityItem)
                     frm.AddNodeFromDiagram(parentNode, formDic)

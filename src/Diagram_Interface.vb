@@ -582,6 +582,7 @@ Public Class Diagram_Interface
                 ' The database ID exists only after the item is created, so it is added after the
                 ' dialog closes.
                 entityReference.Add("ID", Main.frm.CreateListItemFromDiagram(entityReference, CType(parentNode.Tag, String)))
+                If entityReference("ID") = 0 Then Exit Sub ' creation failed and was reported
                 curItem = New PicEntity(mPicture.firstBranch, 0, 0, entityType, CStr(entityReference("Number") & ":" & entityReference("Name")), CType(entityReference("ID"), String), "Interfaces")
                 mPicture.Add(curItem)
                 picCanvas.Invalidate()
@@ -629,7 +630,7 @@ Public Class Diagram_Interface
                             ' The database entity is deleted before the box.
                             Main.frm.DeleteEntity(itm)
                             'Call RemovePictureElement from diagram....
-                            Call mPicture.Delete(mPicture.SelectedElement)
+                            If Not children.Contains(itm) Then Call mPicture.Delete(mPicture.SelectedElement) ' kept after Cancel
                             Exit For
                         End If
                     Next

@@ -150,6 +150,10 @@ Public Class FfbdJobTests
                     c.btnCreate.PerformClick()
                 End Sub))
             Assert.Equal("1.4", proposed)
+            Assert.Equal({"Create New Entity", "Error creating new item from diagram: The Number field cannot be blank."}, Dialogs.Answering(DialogResult.OK, Sub() dg.InsertToolStripMenuItem.PerformClick(),
+                Sub(f) If TypeOf f Is CreateNewEntity Then CType(f, CreateNewEntity).txtNumber.Text = "" : CType(f, CreateNewEntity).btnCreate.PerformClick()))
+            Mouse(dg, MouseButtons.Right, Pic(dg).GetEntity(p.f("1.2")))
+            Assert.Single(Dialogs.Answering(DialogResult.Cancel, Sub() dg.DeleteToolStripMenuItem.PerformClick()))   ' the box stays where it was
             Assert.Equal({"1.1: Item 1.1", "1.2: Item 1.2", "1.3: Item 1.3", "2: Item 2", "1.4: New step"}, children())
             Assert.Equal({"1.1", "1.2", "1.3", "1.4", "2"}, linked())
             Assert.Equal({"1.1", "1.2", "1.3", "2", "1.4", "Line"}, Elements(Pic(dg).elements))

@@ -146,8 +146,13 @@ Public Class InterfaceJobTests
             Assert.Equal({"1", sys("1").ToString()}, child.GetParents().Single().Where(Function(s, i) i <> 1))
             Assert.Equal("Pump", Box(d, CInt(node.Tag)).name)
 
+            Dim before = Drawn(d)
+            Assert.Equal({"Create New Entity", "Error creating new item from diagram: The Number field cannot be blank."}, Dialogs.Answering(DialogResult.OK, Sub() d.AddNewEntityToolStripMenuItem.PerformClick(),
+                Sub(fm) If TypeOf fm Is CreateNewEntity Then CType(fm, CreateNewEntity).txtNumber.Text = "" : CType(fm, CreateNewEntity).btnCreate.PerformClick()))
             Dim b = Box(d, sys("1.3"))
             Mouse(d.picCanvas, "OnMouseDown", b.X1 + 40, b.Y1 + 40)
+            Assert.Single(Dialogs.Answering(DialogResult.Cancel, Sub() d.DeleteEntityToolStripMenuItem.PerformClick()))
+            Assert.Equal(before, Drawn(d))   ' no box for the failed create, and the cancelled one stays
             Assert.Equal({"Are you sure you want to delete this node? All copies of this node and all child nodes will also be deleted."},
                          Dialogs.Answering(DialogResult.OK, Sub() d.DeleteEntityToolStripMenuItem.PerformClick()))
             Mouse(d.picCanvas, "OnMouseUp", b.X1 + 40, b.Y1 + 40)
