@@ -15,6 +15,8 @@ Public Class SchemaEditor
 
     Private Sub tabViewSchema_Enter(sender As Object, e As EventArgs) Handles tabViewSchema.Enter
         ' Rebuilt on every entry to this tab so the grid reflects changes made on the other tabs.
+        ' Mono raises Enter again when focus moves inside the page; the page holds the focus then, so skip.
+        If tabViewSchema.ContainsFocus Then Exit Sub
         ' If the constructor throws, schema is left Nothing.
         schema = Nothing
         Try
@@ -146,6 +148,7 @@ Public Class SchemaEditor
     End Sub
 
     Private Sub tabModifySchema_Enter(sender As Object, e As EventArgs) Handles tabModifySchema.Enter
+        If tabModifySchema.ContainsFocus Then Exit Sub
         Try
             cmbCategoryFwd.DataSource = schema.categories
             cmbChildFwd.DataSource = schema.categories

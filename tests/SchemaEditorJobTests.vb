@@ -18,7 +18,10 @@ Public Class SchemaEditorJobTests
     End Function
 
     Private Shared Function Click(ByVal b As Button, Optional ByVal answer As DialogResult = DialogResult.OK) As String
-        Return String.Join("/", Dialogs.Answering(answer, Sub() b.PerformClick()))
+        Return String.Join("/", Dialogs.Answering(answer, Sub()
+                                                          b.Focus()
+                                                          b.PerformClick()
+                                                      End Sub))
     End Function
 
     Private Shared Function Rows(ByVal se As SchemaEditor) As List(Of String)
@@ -48,6 +51,7 @@ Public Class SchemaEditorJobTests
 
             se.lstSchemaList.SelectedItems.Clear()
             Assert.StartsWith("Error deleting relationship: ", Click(se.btnDeleteRelationship, DialogResult.Yes))
+            se.lstSchemaList.Focus()
             se.lstSchemaList.Items.Cast(Of ListViewItem).Single(Function(i) i.SubItems("Relationship").Text = "Performs").Selected = True
             Assert.Equal("Are you sure you want to delete the 'Performs' relationship between " & vbCr & "'Capability' and 'Function'", Click(se.btnDeleteRelationship, DialogResult.Yes))
             Dim left = {"Capability Comprised By Capability", "Capability Comprises Capability", "Function Comprised By Function", "Function Comprises Function"}
@@ -65,6 +69,7 @@ Public Class SchemaEditorJobTests
         Dim se = Open(cn)
         Try
             se.TabControl1.SelectedTab = se.tabModifySchema
+            se.cmbCategoryFwd.Focus()
             se.cmbCategoryFwd.SelectedItem = "Capability"
             se.cmbChildFwd.SelectedItem = "Function"
             Assert.Equal({"Function", "Capability"}, {se.lblCategoryRev.Text, se.lblChildRev.Text})
