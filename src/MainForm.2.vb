@@ -186,10 +186,10 @@ Partial Public Class MainForm
 
                                             elementNode.ImageIndex = 2
                                             elementNode.SelectedImageIndex = 2
-                                            If strNumber.Length > 1 Then
+                                            If strNumber.Contains(".") Then
                                                 ' The parent number is every dotted part but the
                                                 ' last, e.g. "1.2.3" gives "1.2" and the node is
-                                                ' placed under "1.2". Numbers of a single character
+                                                ' placed under "1.2". Numbers without a dot
                                                 ' go straight under the type node.
                                                 Dim arrNumbers() As String = Split(strNumber, ".")
                                                 Dim reverseNumber As String = ""
@@ -211,7 +211,7 @@ Partial Public Class MainForm
                                     Dim n3 As TreeNode
                                     ' The tree is checked against the new list, and nodes whose
                                     ' elements are no longer in it are removed.
-                                    For Each n3 In node.Nodes
+                                    For Each n3 In New ArrayList(node.Nodes)
                                         RemoveNode(n3, listE)
                                     Next
 

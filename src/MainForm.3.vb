@@ -46,7 +46,7 @@ Partial Public Class MainForm
         Else
 
             'PATCH FIX - if the node belongs to more than one parent we need to add a treenode for each link, (except the first one)
-            If thisNode.Tag = treeCapability.SelectedNode.Tag Then
+            If CStr(thisNode.Tag) = CStr(treeCapability.SelectedNode?.Tag) Then
                 treeRel.Nodes(0).Nodes.Clear()
                 PopulateRelationshipControls(GetCurrentObject(thisNode))
             End If
@@ -77,7 +77,7 @@ Partial Public Class MainForm
                         AddNodes(parentObjectNode, newNode)
 
                         'register this node in the relationship control
-                        If parentObjectNode.Tag = treeCapability.SelectedNode.Tag Then
+                        If CStr(parentObjectNode.Tag) = CStr(treeCapability.SelectedNode?.Tag) Then
                             treeRel.Nodes(0).Nodes.Clear()
                             PopulateRelationshipControls(GetCurrentObject(parentObjectNode))
                         End If
@@ -113,10 +113,10 @@ Partial Public Class MainForm
                     oldParentNode = thisNode.Parent
                     RemoveNodes(thisNode)
                     'register this node in the relationship control
-                    If parentNode.Tag = treeCapability.SelectedNode.Tag Then
+                    If CStr(parentNode.Tag) = CStr(treeCapability.SelectedNode?.Tag) Then
                         treeRel.Nodes(0).Nodes.Clear()
                         PopulateRelationshipControls(GetCurrentObject(parentNode))
-                    ElseIf oldParentNode.Tag = treeCapability.SelectedNode.Tag Then
+                    ElseIf CStr(oldParentNode.Tag) = CStr(treeCapability.SelectedNode?.Tag) Then
                         treeRel.Nodes(0).Nodes.Clear()
                         PopulateRelationshipControls(GetCurrentObject(oldParentNode))
                     End If
@@ -242,7 +242,7 @@ Partial Public Class MainForm
         Else
 
             ' Children are handled first, so a subtree is pruned from the bottom up.
-            For Each node As TreeNode In parentNode.Nodes
+            For Each node As TreeNode In New ArrayList(parentNode.Nodes)
                 RemoveNode(node, cls)
             Next
 

@@ -149,9 +149,9 @@ Public Class PreferencesJobTests
         Dim cn = PollingProject(1800, ids)
         Dim frm = TestApp.ShowMainForm()
         Try
-            frm.treeCapability.SelectedNode = frm.treeCapability.Nodes(0).Nodes(0).Nodes(0)
-            ' Another client: a new item and a new child, a rename, a renumber, a delete, a second parent.
-            TestApp.AddItems(cn, "Capability", "4")
+            frm.treeCapability.SelectedNode = frm.treeCapability.Nodes(0).Nodes(0)
+            ' Another client: new items and a new child, a rename, a renumber, a delete, a second parent.
+            Dim added = TestApp.AddItems(cn, "Capability", "4", "5")
             Dim child As New Entity(New Dictionary(Of String, Object) From {{"entityType", "Capability"}, {"Number", "1.3"}, {"Name", "Item 1.3"}, {"Description", ""}}, cn)
             child.CreateRecord()
             child.SetComprisedBy(ids("1"))
@@ -160,12 +160,21 @@ Public Class PreferencesJobTests
             Item(cn, ids("3")).Delete()
             Item(cn, ids("1.1")).SetComprisedBy(ids("2"))
             Assert.Empty(Dialogs.Answering(DialogResult.OK, Sub() frm.PollTimer(Nothing)))
-            Assert.Equal({"1: Item 1", "  1.1: Item 1.1", "  1.3: Item 1.3", "  1.4: Item 1.2", "2: Renamed", "  1.1: Item 1.1", "4: Item 4"}, Tree(frm))
+            Assert.Equal({"1: Item 1", "  1.1: Item 1.1", "  1.3: Item 1.3", "  1.4: Item 1.2", "2: Renamed", "  1.1: Item 1.1", "4: Item 4", "5: Item 5"}, Tree(frm))
 
             ' Unlinked from one of its parents, the item leaves that place only.
             Item(cn, ids("1.1")).DeleteComprisedByParent(ids("1"))
             Assert.Empty(Dialogs.Answering(DialogResult.OK, Sub() frm.PollTimer(Nothing)))
-            Assert.Equal({"1: Item 1", "  1.3: Item 1.3", "  1.4: Item 1.2", "2: Renamed", "  1.1: Item 1.1", "4: Item 4"}, Tree(frm))
+            Assert.Equal({"1: Item 1", "  1.3: Item 1.3", "  1.4: Item 1.2", "2: Renamed", "  1.1: Item 1.1", "4: Item 4", "5: Item 5"}, Tree(frm))
+
+            ' Nothing selected: a top item numbered 10 shows, and neighbours deleted together all leave.
+            frm.treeCapability.SelectedNode = Nothing
+            TestApp.AddItems(cn, "Capability", "10")
+            For Each gone In {added("4"), added("5"), CInt(child.properties("ID")), ids("1.2")}
+                Item(cn, gone).Delete()
+            Next
+            Assert.Empty(Dialogs.Answering(DialogResult.OK, Sub() frm.PollTimer(Nothing)))
+            Assert.Equal({"1: Item 1", "2: Renamed", "  1.1: Item 1.1", "10: Item 10"}, Tree(frm))
         Finally
             CloseForm(frm)
         End Try
