@@ -197,6 +197,9 @@ Public Class PreferencesJobTests
             TestApp.AddItems(cn, "Capability", "4")
             Pump(3000, Function() shows("4: Item 4"))
             Assert.True(shows("4: Item 4"))
+            ' The run that showed it restarts the timer as it ends: turning polling off waits for that.
+            Dim pollEnded = Function() CBool(GetType(MainForm).GetField("safeToCloseMainForm", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(frm))
+            Pump(3000, pollEnded)
 
             polling(False)
             TestApp.AddItems(cn, "Capability", "5")
