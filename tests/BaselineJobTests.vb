@@ -125,7 +125,7 @@ Public Class BaselineJobTests
             Assert.Equal("SELECT Number, Name FROM Baseline_Requirement_v1 WHERE Number <> '1'", form.lblQuery.Text)
             form.btnSQL.PerformClick()
             Assert.Equal({"2|Item 2", "1.1|Item 1.1"}, QueryJobTests.Rows(form.dgvBaseline))
-            Dim file = Path.Combine(Path.GetTempPath(), "ocdb-baseline-export.xlsx")
+            Dim file = Path.Combine(Path.GetTempPath(), "ocdb-export", "ocdb-baseline-export.xlsx")
             Assert.Equal({"Number" & vbTab & "Name", "2" & vbTab & "Item 2", "1.1" & vbTab & "Item 1.1"}, QueryJobTests.Export(form.btnExcelSQL, file, DialogResult.OK))
             Assert.Null(QueryJobTests.Export(form.btnExcelSQL, file, DialogResult.Cancel))
 

@@ -6,7 +6,7 @@ Imports OCDb.App
 ''' <summary>Issue 8: the Search, SQL Query and Orphans tabs of MainForm and their Excel buttons.</summary>
 Public Class QueryJobTests
 
-    Private ReadOnly xls As String = Path.Combine(Path.GetTempPath(), "ocdb-query-export.xlsx")
+    Private ReadOnly xls As String = Path.Combine(Path.GetTempPath(), "ocdb-export", "ocdb-query-export.xlsx")
 
     ''' <summary>Requirement 1, 1.1, 2 and Function 1, 2; Requirement 1 is linked to Function 2.</summary>
     Private Function Setup() As MainForm
@@ -30,6 +30,9 @@ Public Class QueryJobTests
     ''' <summary>Clicks an Excel button and answers its save dialog with the file (OK) or Cancel;
     ''' returns the file's lines, Nothing when no file was written.</summary>
     Friend Shared Function Export(ByVal button As Button, ByVal file As String, ByVal answer As DialogResult) As String()
+        ' Mono's file dialog opens in the last folder saved to and lists it on a thread that fails
+        ' when the dialog has closed first, so exports go to a folder of their own, kept small.
+        IO.Directory.CreateDirectory(IO.Path.GetDirectoryName(file))
         IO.File.Delete(file)
         Dim seen = Dialogs.Answering(answer, Sub() button.PerformClick(),
                                      Sub(dialog)
