@@ -29,11 +29,11 @@ Public Class frmBaselineReview
             Loop
             MsgBox("Error getting properties for this category: " & msg, MsgBoxStyle.Critical)
         End Try
-        lblQuery.Text = "SELECT " & lstFields.SelectedItems.Item(0) & " FROM " & cmbBaseline.SelectedValue
+        lblQuery.Text = "SELECT " & If(lstFields.SelectedItems.Count > 0, lstFields.SelectedItems.Item(0), "") & " FROM " & cmbBaseline.SelectedValue
     End Sub
 
     Private Sub lstFields_SelectedValueChanged(sender As Object, e As EventArgs) Handles lstFields.SelectedValueChanged
-        Dim str As String = lstFields.SelectedItems.Item(0)
+        Dim str As String = If(lstFields.SelectedItems.Count > 0, lstFields.SelectedItems.Item(0), "")
         For i As Integer = 1 To lstFields.SelectedItems.Count - 1
             str &= ", " & lstFields.SelectedItems.Item(i)
         Next
@@ -41,7 +41,7 @@ Public Class frmBaselineReview
     End Sub
 
     Private Sub txtCriteria_TextChanged(sender As Object, e As EventArgs) Handles txtCriteria.TextChanged
-        Dim str As String = lstFields.SelectedItems.Item(0)
+        Dim str As String = If(lstFields.SelectedItems.Count > 0, lstFields.SelectedItems.Item(0), "")
         For i As Integer = 1 To lstFields.SelectedItems.Count - 1
             str &= ", " & lstFields.SelectedItems.Item(i)
         Next

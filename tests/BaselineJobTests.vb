@@ -108,11 +108,7 @@ Public Class BaselineJobTests
             QueryJobTests.Choose(form.cmbBaseline, "Baseline_Requirement_v1")
             Assert.Equal({"Baseline_Allocated_Requirement_Function_v1", "Baseline_Requirement_v1"}, form.cmbBaseline.Items.Cast(Of String))
             Assert.Equal({"ID", "Number", "Name", "Description", "Number1", "Number2", "Number3", "Number4", "Number5", "Number6"}, form.lstFields.Items.Cast(Of String))
-            Try
-                form.lstFields.ClearSelected()
-            Catch ex As ArgumentOutOfRangeException
-                ' lstFields_SelectedValueChanged reads SelectedItems(0) of an empty selection.
-            End Try
+            form.lstFields.ClearSelected()
             Assert.Equal({"You must select at least one field."}, Dialogs.Answering(DialogResult.OK, Sub() form.btnSQL.PerformClick()))
 
             form.lstFields.SelectedItem = "Number"
@@ -131,6 +127,33 @@ Public Class BaselineJobTests
 
             form.txtCriteria.Text = "Number <>"
             Assert.StartsWith("Error: Check your SQL syntax", Assert.Single(Dialogs.Answering(DialogResult.OK, Sub() form.btnSQL.PerformClick())))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ReviewBaselinePreviewsTheQueryWithNoFieldSelected()
+        Dim cn As String = Nothing
+        Setup(cn)
+        Call New myDatabase(cn).Copy("Requirement", "Baseline_Requirement_v1")
+        Call New myDatabase(cn).Copy("Function", "Baseline_Function_v1")
+        Dim file = StandIn.StandInConnection.FileOf(cn)
+        Using main = TestApp.ShowMainForm(), form = Opened(Of frmBaselineReview)(main.ReviewBaselineToolStripMenuItem)
+            Try
+                form.txtCriteria.Text = "Number <> '1'"
+                Assert.Equal("SELECT  FROM  WHERE Number <> '1'", form.lblQuery.Text)
+                QueryJobTests.Choose(form.cmbBaseline, "Baseline_Requirement_v1")
+                Assert.Equal("SELECT ID FROM Baseline_Requirement_v1", form.lblQuery.Text)
+                form.lstFields.ClearSelected()
+                Assert.Equal("SELECT  FROM Baseline_Requirement_v1", form.lblQuery.Text)
+
+                ' The database is out of reach when the other baseline is picked.
+                IO.File.Move(file, file & ".away")
+                Dim seen = Dialogs.Answering(DialogResult.OK, Sub() form.cmbBaseline.SelectedItem = "Baseline_Function_v1")
+                Assert.StartsWith("Error getting properties for this category: ", Assert.Single(seen))
+                Assert.Equal("SELECT  FROM Baseline_Function_v1", form.lblQuery.Text)
+            Finally
+                If IO.File.Exists(file & ".away") Then IO.File.Move(file & ".away", file)
+            End Try
         End Using
     End Sub
 End Class
