@@ -17,12 +17,14 @@ Public Class SchemaEditor
         ' Rebuilt on every entry to this tab so the grid reflects changes made on the other tabs.
         ' Mono raises Enter again when focus moves inside the page; the page holds the focus then, so skip.
         If tabViewSchema.ContainsFocus Then Exit Sub
-        ' If the constructor throws, schema is left Nothing.
+        ' If the rebuild throws, the schema in use before it is put back, so the other tabs still work.
+        Dim oldSchema = schema
         schema = Nothing
         Try
             schema = New OCDb.BO.Schema(frmProjectSelect.projectName.cnString)
             Call PopulateSchemaGrid()
         Catch ex As Exception
+            schema = oldSchema
             'Error loading schema
             Dim myMessage As String = Nothing
             ' Joins the messages of the whole exception chain, outermost first, with no separator:
@@ -310,7 +312,17 @@ gotIt:
     End Sub
 
     Private Sub tabAddElements_Enter(sender As Object, e As EventArgs) Handles tabAddElements.Enter
-        lstCurrentEntities.DataSource = schema.categories
+        Try
+            lstCurrentEntities.DataSource = schema.categories
+        Catch ex As Exception
+            'Error getting schema categories
+            Dim myMessage As String = Nothing
+            Do Until ex Is Nothing
+                myMessage &= ex.Message
+                ex = ex.InnerException
+            Loop
+            MsgBox("Error getting schema categories: " & myMessage, MsgBoxStyle.Critical)
+        End Try
     End Sub
 
     Private Sub btnAddEntity_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnAddEntity.Click
@@ -370,8 +382,8 @@ gotIt:
     End Sub
 
     Private Sub btnArrowDown_Click(sender As Object, e As EventArgs) Handles btnArrowDown.Click
-        ' The last item cannot move further down.
-        If lstCurrentEntities.SelectedIndex < lstCurrentEntities.Items.Count - 1 Then
+        ' The last item cannot move further down, and a missing selection (index -1) cannot move.
+        If lstCurrentEntities.SelectedIndex > -1 And lstCurrentEntities.SelectedIndex < lstCurrentEntities.Items.Count - 1 Then
             Dim myIndex = lstCurrentEntities.SelectedIndex
             Try
                 schema.IncreaseRank(lstCurrentEntities.SelectedItem)

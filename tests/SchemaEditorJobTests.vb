@@ -165,4 +165,30 @@ Public Class SchemaEditorJobTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub AnUnreachableDatabaseIsReportedOnEachTabAndTheTabsWorkOnceItIsBack()
+        Dim cn As String = Nothing
+        Dim se = Open(cn)
+        Dim file = StandIn.StandInConnection.FileOf(cn)
+        Try
+            IO.File.Move(file, file & ".away")
+            Dim seen = Dialogs.Answering(DialogResult.OK, Sub()
+                                                              se.TabControl1.SelectedTab = se.tabAddElements
+                                                              se.TabControl1.SelectedTab = se.tabViewSchema
+                                                          End Sub)
+            Assert.Equal(2, seen.Count)
+            Assert.StartsWith("Error getting schema categories: ", seen(0))
+            Assert.StartsWith("Error adding schema: ", seen(1))
+            IO.File.Move(file & ".away", file)
+            se.TabControl1.SelectedTab = se.tabAddElements
+            Assert.Equal({"Capability", "Function"}, se.lstCurrentEntities.Items.Cast(Of String))
+            se.TabControl1.SelectedTab = se.tabViewSchema
+            Assert.Equal(DbRows(cn), Rows(se))
+        Finally
+            If IO.File.Exists(file & ".away") Then IO.File.Move(file & ".away", file)
+            se.Dispose()
+            Main.frm.Dispose()
+        End Try
+    End Sub
+
 End Class
