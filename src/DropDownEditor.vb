@@ -98,7 +98,8 @@ Public Class DropDownEditor
     End Sub
 
     Private Sub btnArrowDown_Click(sender As Object, e As EventArgs) Handles btnArrowDown.Click
-        If lstItems.SelectedIndex < lstItems.Items.Count - 1 Then
+        ' This excludes the bottom item and the no-selection value of -1.
+        If lstItems.SelectedIndex > -1 And lstItems.SelectedIndex < lstItems.Items.Count - 1 Then
             Dim i = lstItems.SelectedIndex
             Try
                 cmb.MoveItemDown(lstItems.SelectedIndex)
