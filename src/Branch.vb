@@ -282,19 +282,18 @@ Public Class Branch
                 pIndex.Value.Y1 += yShift
                 If pIndex.Value.picElmType = "OR" Then
                     Me.InsertOR(pIndex, yShift)
-                Else
-                    pIndex = pIndex.NextItem
-                    While Not pIndex Is Nothing
-                        ' Later elements are spaced by square, not by the previous element's
-                        ' width.
-                        pIndex.Value.X1 = pIndex.PrevItem.Value.X1 + square
-                        pIndex.Value.Y1 += yShift
-                        If pIndex.Value.picElmType = "OR" Then
-                            Me.InsertOR(pIndex, yShift)
-                        End If
-                        pIndex = pIndex.NextItem
-                    End While
                 End If
+                pIndex = pIndex.NextItem
+                While Not pIndex Is Nothing
+                    ' Later elements are spaced by square, not by the previous element's
+                    ' width.
+                    pIndex.Value.X1 = pIndex.PrevItem.Value.X1 + square
+                    pIndex.Value.Y1 += yShift
+                    If pIndex.Value.picElmType = "OR" Then
+                        Me.InsertOR(pIndex, yShift)
+                    End If
+                    pIndex = pIndex.NextItem
+                End While
             Next
         Catch ex As Exception
             Throw New Exception("Error inserting OR branch: " & ex.Message)

@@ -225,8 +225,8 @@ Public Class Diagram_FFBD
                                 End If
                             End If
                             For Each tn1 As TreeNode In children
-                                ChildObj = frm.GetCurrentObject(tn1)
-                                If ChildObj.IsOutputFromChild(entObj.properties.Item("ID"), carsReadWriteLink) Then
+                                Dim SiblingObj As Entity = frm.GetCurrentObject(tn1)
+                                If SiblingObj.IsOutputFromChild(entObj.properties.Item("ID"), carsReadWriteLink) Then
                                     ItemValue.outputFrom.Add(mPicture.GetEntity(tn1.Tag))
                                     carsReadWriteLink = False
                                     foundItem = True
@@ -980,8 +980,10 @@ Public Class Diagram_FFBD
                     End If
                 Else
                     ' With nothing under the cursor the start point stays in raw canvas pixels,
-                    ' because the panning code in MouseMove subtracts raw e.X and e.Y from it.
+                    ' because the panning code in MouseMove subtracts raw e.X and e.Y from it. An
+                    ' element pressed on before without a drag is let go, so the drag pans.
                     mStartPoint = New Point(e.X, e.Y)
+                    mCutObject = Nothing
                 End If
 
             End If

@@ -422,6 +422,8 @@ Public Class OR_H
                 Loop
                 'Draw little vertical lines between elmnts of ORs
                 item = br(i).Head.NextItem
+                ' A branch that holds only its head item has nothing to join.
+                If item Is Nothing Then Continue For
                 Dim tx As Integer = item.Value.X1 + square / 2
                 Dim ty As Integer = item.Value.Y1
                 Dim bx As Integer = tx

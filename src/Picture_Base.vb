@@ -1,4 +1,6 @@
 Imports System.IO
+Imports System.Reflection
+Imports System.Runtime.Serialization
 Imports System.Runtime.Serialization.Formatters.Binary
 Imports OCDb.BO
 
@@ -202,7 +204,7 @@ Imports OCDb.BO
 
         Try
 
-            Dim formatter As New BinaryFormatter
+            Dim formatter As New BinaryFormatter With {.Binder = New DiagramBinder}
             curObject.GetDiagram(bin_file_writer, diagramtype)
             tmp_stream.Seek(0, SeekOrigin.Begin)
 
@@ -215,6 +217,31 @@ Imports OCDb.BO
         End Try
 
     End Function
+
+    ''' <summary>
+    ''' Lets stored diagram bytes make only the program's own diagram types (pictures, their
+    ''' elements, list nodes, data items and connections) and the framework types these hold. Any
+    ''' other type is refused before an object of it is made.
+    ''' </summary>
+    Friend NotInheritable Class DiagramBinder
+        Inherits SerializationBinder
+
+        Public Overrides Function BindToType(ByVal assemblyName As String, ByVal typeName As String) As Type
+            Dim t As Type = Nothing
+            If {GetType(Object), GetType(Color), GetType(Picture_Base)}.Any(Function(k) k.Assembly.GetName().Name = New AssemblyName(assemblyName).Name) Then
+                t = Type.GetType(typeName & ", " & assemblyName, False)
+            End If
+            If t Is Nothing OrElse Not Admitted(t) Then Throw New SerializationException("The stored diagram holds a type that no diagram has: " & typeName)
+            Return t
+        End Function
+
+        Private Shared Function Admitted(ByVal t As Type) As Boolean
+            If t.IsArray Then Return Admitted(t.GetElementType())
+            If t.IsGenericType AndAlso t.GetGenericTypeDefinition() Is GetType(List(Of )) Then Return Admitted(t.GetGenericArguments()(0))
+            Return t Is GetType(Guid) OrElse t Is GetType(Color) OrElse (t.Assembly Is GetType(Picture_Base).Assembly AndAlso
+                (GetType(Picture_Base).IsAssignableFrom(t) OrElse GetType(PicElm).IsAssignableFrom(t) OrElse t Is GetType(EntityItem) OrElse t Is GetType(DataItem) OrElse t Is GetType(Connection)))
+        End Function
+    End Class
 
     Public Sub SavePictureBinary(ByRef curObject As BO.Entity, ByVal diagramType As String)
         Try

@@ -899,7 +899,7 @@ Public Class Picture_FFBD
             Dim oBWriter As New BinaryWriter(oStream)
             ' use an instance of formatter so that we can save the dataset in .net 2.0 format to the database,
             ' and be able to read it in .net 3.5
-            Dim formatter As New Runtime.Serialization.Formatters.Binary.BinaryFormatter
+            Dim formatter As New Runtime.Serialization.Formatters.Binary.BinaryFormatter With {.Binder = New DiagramBinder}
             ' get the picture into the memory stream
             curObject.GetDiagram(oBWriter, diagramtype)
             oStream.Seek(0, SeekOrigin.Begin)

@@ -42,8 +42,8 @@ Public Class FfbdJobTests
     End Function
 
     ''' <summary>A tree menu item clicked on the selected node; returns the dialogs it showed.</summary>
-    Private Shared Function TreeMenu(ByVal p As Project, ByVal menuItem As ToolStripItem) As List(Of String)
-        Return Dialogs.Answering(DialogResult.OK, Sub() GetType(MainForm).GetMethod("mnuAddNode_ItemClicked", Hidden).Invoke(p.mf, {p.mf.mnuAddNode, New ToolStripItemClickedEventArgs(menuItem)}))
+    Private Shared Function TreeMenu(ByVal p As Project, ByVal menuItem As ToolStripItem, Optional ByVal answer As DialogResult = DialogResult.OK) As List(Of String)
+        Return Dialogs.Answering(answer, Sub() GetType(MainForm).GetMethod("mnuAddNode_ItemClicked", Hidden).Invoke(p.mf, {p.mf.mnuAddNode, New ToolStripItemClickedEventArgs(menuItem)}))
     End Function
 
     Private Shared Function ShowFfbd(ByVal p As Project) As Diagram_FFBD
@@ -66,6 +66,12 @@ Public Class FfbdJobTests
         Return list
     End Function
 
+    ''' <summary>The data items shown, in number order, as "number:producers>consumers".</summary>
+    Private Shared Function DataFlows(ByVal dg As Diagram_FFBD) As List(Of String)
+        Return Pic(dg).data.OrderBy(Function(x) x.mValue.number).Select(Function(x) x.mValue.number.Trim() & ":" &
+                   String.Join(",", x.outputFrom.Select(Function(e) e.number)) & ">" & String.Join(",", x.inputsTo.Select(Function(e) e.number))).ToList()
+    End Function
+
     ''' <summary>Presses (and for a drag moves and releases) the mouse on the canvas, as picCanvas gets it.</summary>
     Private Shared Sub Mouse(ByVal dg As Diagram_FFBD, ByVal button As MouseButtons, ByVal at As PicElm, Optional ByVal dropOn As PicElm = Nothing)
         ' An entity's box and a line's middle lie 50 right and down of X1, Y1; an OR's circle 20 right.
@@ -76,6 +82,25 @@ Public Class FfbdJobTests
             raise("MouseUp", dropOn)
         End If
     End Sub
+
+    ''' <summary>Raises one canvas mouse event (MouseDown, MouseMove or MouseUp) at x, y.</summary>
+    Private Shared Sub Canvas(ByVal dg As Diagram_FFBD, ByVal ev As String, ByVal button As MouseButtons, ByVal x As Integer, ByVal y As Integer)
+        GetType(Diagram_FFBD).GetMethod("picCanvas_" & ev, Hidden).Invoke(dg, {dg.picCanvas, New MouseEventArgs(button, 1, x, y, 0)})
+    End Sub
+
+    ''' <summary>A shape of a kind that the program does not have; counts the ones made from stored bytes.</summary>
+    <Serializable>
+    Public Class OtherShape
+        Inherits PicEntity
+        Public Shared Made As Integer
+        Public Sub New(ByVal branchID As Guid, ByVal nodeTag As Integer)
+            MyBase.New(branchID, 0, 0, "Function", "9:Other", nodeTag)
+        End Sub
+        <Runtime.Serialization.OnDeserialized>
+        Private Sub Counted(ByVal context As Runtime.Serialization.StreamingContext)
+            Made += 1
+        End Sub
+    End Class
 
     <Fact>
     Public Sub ShowFfbdDrawsTheChildrenInNumberOrderForOneUserAtATime()
@@ -122,6 +147,100 @@ Public Class FfbdJobTests
             dg.Dispose()   ' left locked, as after a crash
             Assert.Equal({"Diagram has been unlocked."}, TreeMenu(p, p.mf.unlockFFBD))
             Assert.False(New DiagramLock("FFBD", "Function", p.f("1"), p.cn).Locked)
+        Finally
+            Close(p)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub StoredDiagramsLoadWithTheirConstructsAndDataButNoOtherKindsOfObject()
+        Dim p = Open(True)
+        Try
+            Dim dg = ShowFfbd(p)
+            Mouse(dg, MouseButtons.Right, Pic(dg).GetEntity(p.f("1.2")))
+            Assert.Single(Dialogs.Answering(DialogResult.OK, Sub() dg.InsertANDBranchToolStripMenuItem.PerformClick()))
+            Mouse(dg, MouseButtons.Right, Pic(dg).GetEntity(p.f("1.1")))
+            dg.InsertLOOPToolStripMenuItem.PerformClick()
+            dg.dlgFillColor.Color = Color.Red
+            Mouse(dg, MouseButtons.Right, Pic(dg).GetEntity(p.f("1.3")))
+            Assert.Single(Dialogs.Answering(DialogResult.OK, Sub() dg.SelectFillColour.PerformClick()))
+            dg.ShowDataItemsToolStripMenuItem1.PerformClick()
+            Assert.Empty(Dialogs.Answering(DialogResult.OK, Sub() dg.Close()))
+
+            dg = ShowFfbd(p)
+            Dim picture = Pic(dg)
+            Assert.Equal({"ORLOOP", "1.1", "OR", "1.2", "1.3", "Line"}, Elements(picture.elements))
+            Assert.Equal("AND", CType(picture.elements.Head.NextItem.NextItem.Value, ORConstruct).andOR)
+            Assert.Equal(Color.Red.ToArgb(), picture.GetEntity(p.f("1.3")).FillColor.ToArgb())
+            Assert.True(picture.showData)
+            Assert.Equal(3, picture.data.Count)
+            Assert.Empty(Dialogs.Answering(DialogResult.OK, Sub() dg.Close()))
+
+            ' A stored diagram that holds a shape of a kind the program does not have is refused
+            ' before any such shape is made.
+            Dim altered As New Picture_FFBD(100, 100, "Function", "FFBD")
+            altered.Add(New OtherShape(altered.firstBranch, p.f("1.1")))
+            altered.SavePictureBinary(Item(p, "1"), "FFBD")
+            OtherShape.Made = 0
+            Dim shown = TreeMenu(p, p.mf.showFFBDDiagram, DialogResult.No)
+            Assert.Equal(0, OtherShape.Made)
+            Assert.StartsWith("The stored diagram holds a type that no diagram has: " & GetType(OtherShape).FullName, shown.First())
+        Finally
+            Close(p)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub LeftDragMovesWhatWasPressedOnWithAllItHoldsAndPansFromEmptyCanvas()
+        Dim p = Open(True)
+        Try
+            Dim dg = ShowFfbd(p)
+            Dim picture = Pic(dg)
+            Dim e11 = picture.GetEntity(p.f("1.1")), e13 = picture.GetEntity(p.f("1.3"))
+            ' A click on 1.3, then a drag from the empty canvas below it onto 1.1: a pan, no move.
+            Canvas(dg, "MouseDown", MouseButtons.Left, e13.X1 + 50, e13.Y1 + 50)
+            Canvas(dg, "MouseUp", MouseButtons.Left, e13.X1 + 50, e13.Y1 + 50)
+            Canvas(dg, "MouseDown", MouseButtons.Left, e13.X1 + 50, e13.Y1 + 95)
+            Canvas(dg, "MouseMove", MouseButtons.Left, e11.X1 + 50, e11.Y1 + 50)
+            Canvas(dg, "MouseUp", MouseButtons.Left, e11.X1 + 50, e11.Y1 + 50)
+            Assert.Equal({"1.1", "1.2", "1.3", "Line"}, Elements(picture.elements))
+
+            ' An OR whose lower branch starts with a nested OR before 1.1, dragged into the upper
+            ' branch of another OR, takes 1.1 along on its branch.
+            Dim insertOr = Sub(at As PicElm)
+                               Mouse(dg, MouseButtons.Right, at)
+                               Assert.Single(Dialogs.Answering(DialogResult.OK, Sub() dg.InsertORBranchToolStripMenuItem.PerformClick()))
+                           End Sub
+            insertOr(e11)
+            Dim outer = CType(picture.elements.Head.Value, ORConstruct)
+            Mouse(dg, MouseButtons.Left, e11, outer.br(1).Head.Value)
+            insertOr(e11)
+            Dim nested = outer.br(1).Head.Value
+            insertOr(e13)
+            Dim other = CType(picture.elements.Head.NextItem.NextItem.Value, ORConstruct)
+            Mouse(dg, MouseButtons.Left, outer, other.br(0).Head.Value)
+            Assert.Equal({"1.2", "OR", "1.3", "Line"}, Elements(picture.elements))
+            Assert.Equal({"OR", "Line"}, Elements(other.br(0)))
+            Assert.Equal({"OR", "1.1", "Line"}, Elements(outer.br(1)))
+            Assert.Equal(nested.Y1, e11.Y1)
+        Finally
+            Close(p)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub DataItemsLinkAnOutputOfAChildsOwnPartToThatChild()
+        Dim p = Open(True)
+        Try
+            ' 1.2.1, a part of 1.2, outputs data item 4, which 1.3 takes in after data item 2.
+            Dim part As New Entity(New Dictionary(Of String, Object) From {{"ID", TestApp.AddItems(p.cn, "Function", "1.2.1")("1.2.1")}, {"entityType", "Function"}}, p.cn)
+            part.SetComprisedBy(p.f("1.2"))
+            Dim four = TestApp.AddItems(p.cn, "DataItem", "4")("4")
+            part.CreateLink("Output", four)
+            Item(p, "1.3").CreateLink("Input", four)
+            Dim dg = ShowFfbd(p)
+            dg.ShowDataItemsToolStripMenuItem1.PerformClick()
+            Assert.Equal({"1:1.1>1.2", "2:1.2>1.3", "3:>1.1", "4:1.2>1.3"}, DataFlows(dg))
         Finally
             Close(p)
         End Try
@@ -223,8 +342,7 @@ Public Class FfbdJobTests
             dg.ShowDataItemsToolStripMenuItem1.PerformClick()
             dg.ShowUIDToolStripMenuItem.PerformClick()
             Assert.True(Pic(dg).showData AndAlso Pic(dg).showUID AndAlso dg.ShowDataItemsToolStripMenuItem1.Checked)
-            Dim flows = Function() Pic(dg).data.OrderBy(Function(x) x.mValue.number).Select(Function(x) x.mValue.number.Trim() & ":" &
-                            String.Join(",", x.outputFrom.Select(Function(e) e.number)) & ">" & String.Join(",", x.inputsTo.Select(Function(e) e.number))).ToList()
+            Dim flows = Function() DataFlows(dg)
             Assert.Equal({"1:1.1>1.2", "2:1.2>1.3", "3:>1.1"}, flows())
             dg.RefreshDiagramToolStripMenuItem.PerformClick()
             dg.RefreshDiagramToolStripMenuItem.PerformClick()
