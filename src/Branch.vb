@@ -317,7 +317,11 @@ Public Class Branch
         Dim fFamily As FontFamily = New FontFamily("Arial")
         Dim font As Font = New Font(fFamily, 8, FontStyle.Regular)
         Dim len As SizeF = g.MeasureString(annotation, font)
-        g.DrawString(annotation, font, text_brush, X1 + 30, Y1 + CInt(square / 2) - 20)
+        Using textBrush As SolidBrush = text_brush
+            g.DrawString(annotation, font, textBrush, X1 + 30, Y1 + CInt(square / 2) - 20)
+        End Using
+        font.Dispose()
+        fFamily.Dispose()
     End Sub
     ''' <summary>
     ''' Sets IsSelected on every Entity, OR and Line node and returns the hit node, or Nothing. Only

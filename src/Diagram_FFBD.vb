@@ -1177,6 +1177,7 @@ Public Class Diagram_FFBD
             Dim inverseX As System.Drawing.Drawing2D.Matrix = X.Clone()
             inverseX.Invert()
             inverseX.TransformPoints(pts)
+            inverseX.Dispose()
             newpts = New Point(pts(0).X, pts(0).Y)
         Catch E As Exception
             Dim sMsg As String = Nothing

@@ -408,9 +408,13 @@ End Class
                 entity = entity.NextItem
             Loop
 
-            thisPen.Dispose()
         Catch ex As Exception
             Throw New Exception("Error drawing Loop: " & ex.Message)
+        Finally
+            thisPen.Dispose()
+            thisFont.Dispose()
+            thisFontFamily.Dispose()
+            thisStringFormat.Dispose()
         End Try
     End Sub
 End Class

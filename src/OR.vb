@@ -304,9 +304,13 @@ Imports System.Drawing
             g.DrawEllipse(pen, gr_elm_rect)
             ' Any andOR value other than "OR" or "AND" leaves the circle unlabelled.
             If Me.andOR = "OR" Then
-                g.DrawString("OR", myFont, Me.text_brush, gr_elm_rect, string_format)
+                Using textBrush As SolidBrush = Me.text_brush
+                    g.DrawString("OR", myFont, textBrush, gr_elm_rect, string_format)
+                End Using
             ElseIf andOR = "AND" Then
-                g.DrawString("&", myFont, Me.text_brush, gr_elm_rect, string_format)
+                Using textBrush As SolidBrush = Me.text_brush
+                    g.DrawString("&", myFont, textBrush, gr_elm_rect, string_format)
+                End Using
             End If
 
             'do the right hand side
@@ -336,10 +340,14 @@ Imports System.Drawing
                     item = item.NextItem
                 Loop
             Next i
-            pen.Dispose()
             Me.fill_brush.Dispose()
         Catch exc As Exception
             Throw New Exception("Error drawing OR: " & exc.Message)
+        Finally
+            pen.Dispose()
+            myFont.Dispose()
+            font_family.Dispose()
+            string_format.Dispose()
         End Try
 
     End Sub
@@ -449,6 +457,8 @@ Public Class OR_H
 
         Catch exc As Exception
             Throw New Exception("Error drawing OR_H: " & exc.Message)
+        Finally
+            pen.Dispose()
         End Try
     End Sub
 

@@ -78,16 +78,19 @@ Public Class PicDataItem
         Dim format1 As New StringFormat()
         format1.LineAlignment = StringAlignment.Near
         format1.LineAlignment = StringAlignment.Near
+        ' Each read of fill_brush or text_brush makes a new brush, so one of each is taken here
+        ' and disposed with the rest.
+        Dim fillBrush As SolidBrush = fill_brush, textBrush As SolidBrush = text_brush
         Try
             g.SmoothingMode = Drawing2D.SmoothingMode.HighQuality
-            g.FillRectangle(fill_brush, rectangle)
+            g.FillRectangle(fillBrush, rectangle)
             g.DrawRectangle(p, rectangle)
             ' A 10-pixel header band holds entityType, the name is centred, and the number sits in
             ' the bottom 10 pixels.
             g.DrawLine(p, rectangle.X, rectangle.Y + 10, rectangle.X + Me.rectangleWidth, rectangle.Y + 10)
-            g.DrawString(entityType, font, text_brush, rectangle.X, rectangle.Y)
-            g.DrawString(name, font, text_brush, rectangle, format)
-            g.DrawString(number, font, text_brush, rectangle.X, rectangle.Y + Me.rectangleHeight - 10)
+            g.DrawString(entityType, font, textBrush, rectangle.X, rectangle.Y)
+            g.DrawString(name, font, textBrush, rectangle, format)
+            g.DrawString(number, font, textBrush, rectangle.X, rectangle.Y + Me.rectangleHeight - 10)
             If IsSelected Then
                 Dim bluePen As Pen = New Pen(Color.Blue, Me.LineWidth)
                 g.DrawRectangle(bluePen, rectangle)
@@ -98,10 +101,16 @@ Public Class PicDataItem
                 DrawGrabHandle(g, X1 + 20 + Me.rectangleWidth, Y1 + 30)
                 DrawGrabHandle(g, X1 + 20 + Me.rectangleWidth, Y1 + 30 + Me.rectangleHeight)
             End If
-            font.Dispose()
-            p.Dispose()
         Catch ex As Exception
             Throw New Exception("Error drawing PicDataItem: " & ex.Message)
+        Finally
+            font.Dispose()
+            p.Dispose()
+            fFamily.Dispose()
+            format.Dispose()
+            format1.Dispose()
+            fillBrush.Dispose()
+            textBrush.Dispose()
         End Try
     End Sub
 End Class

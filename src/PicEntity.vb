@@ -210,10 +210,13 @@ Imports OCDb.BO
         Dim formatString As StringFormat = New StringFormat
         formatString.LineAlignment = StringAlignment.Near
         formatString.LineAlignment = StringAlignment.Near
+        ' Each read of fill_brush or text_brush makes a new brush, so one of each is taken here
+        ' and disposed with the rest.
+        Dim fillBrush As SolidBrush = fill_brush, textBrush As SolidBrush = text_brush
 
         Try
             g.SmoothingMode = SmoothingMode.HighQuality
-            g.FillRectangle(fill_brush, rectangle)
+            g.FillRectangle(fillBrush, rectangle)
 
             'draw borders and separators
             g.DrawRectangle(line_pen, rectangle)
@@ -225,11 +228,11 @@ Imports OCDb.BO
             End If
 
             'draw strings, border and handles
-            g.DrawString(entityType, aFont, text_brush, rectangle.X, rectangle.Y)
-            g.DrawString(name, aFont, text_brush, rectangle, format)
-            g.DrawString(number, aFont, text_brush, rectangle.X, rectangle.Y + rectangleHeight - 10)
+            g.DrawString(entityType, aFont, textBrush, rectangle.X, rectangle.Y)
+            g.DrawString(name, aFont, textBrush, rectangle, format)
+            g.DrawString(number, aFont, textBrush, rectangle.X, rectangle.Y + rectangleHeight - 10)
             ' The object ID is drawn in the bottom-right corner only when displayUID is set.
-            If displayUID Then g.DrawString(nodeTag, aFont, text_brush, rectangle.X + rectangleWidth - 15, rectangle.Y + rectangleHeight - 10)
+            If displayUID Then g.DrawString(nodeTag, aFont, textBrush, rectangle.X + rectangleWidth - 15, rectangle.Y + rectangleHeight - 10)
 
             If IsSelected Then
                 Dim pen As New Pen(Color.Blue, LineWidth)
@@ -254,11 +257,16 @@ Imports OCDb.BO
                 dataItem.Draw(g)
             Next
 
-            aFont.Dispose()
-            line_pen.Dispose()
-
         Catch ex As Exception
             Throw New Exception("Error drawing PicEntity: " & ex.Message)
+        Finally
+            aFont.Dispose()
+            line_pen.Dispose()
+            aFamily.Dispose()
+            format.Dispose()
+            formatString.Dispose()
+            fillBrush.Dispose()
+            textBrush.Dispose()
         End Try
     End Sub
 
@@ -321,10 +329,13 @@ Public Class PicEntity_H
         Dim formatString As StringFormat = New StringFormat
         formatString.LineAlignment = StringAlignment.Near
         formatString.LineAlignment = StringAlignment.Near
+        ' Each read of fill_brush or text_brush makes a new brush, so one of each is taken here
+        ' and disposed with the rest.
+        Dim fillBrush As SolidBrush = fill_brush, textBrush As SolidBrush = text_brush
 
         Try
             g.SmoothingMode = SmoothingMode.HighQuality
-            g.FillRectangle(fill_brush, rectangle)
+            g.FillRectangle(fillBrush, rectangle)
 
             'draw divisions
             g.DrawRectangle(line_pen, rectangle)
@@ -332,10 +343,10 @@ Public Class PicEntity_H
 
 
             'draw strings, border and handles
-            g.DrawString(entityType, aFont, text_brush, rectangle.X, rectangle.Y)
-            g.DrawString(name, aFont, text_brush, rectangle, format)
-            g.DrawString(number, aFont, text_brush, rectangle.X, rectangle.Y + rectangleHeight - 10)
-            If displayUID Then g.DrawString(nodeTag, aFont, text_brush, rectangle.X + rectangleWidth - 15, rectangle.Y + rectangleHeight - 10)
+            g.DrawString(entityType, aFont, textBrush, rectangle.X, rectangle.Y)
+            g.DrawString(name, aFont, textBrush, rectangle, format)
+            g.DrawString(number, aFont, textBrush, rectangle.X, rectangle.Y + rectangleHeight - 10)
+            If displayUID Then g.DrawString(nodeTag, aFont, textBrush, rectangle.X + rectangleWidth - 15, rectangle.Y + rectangleHeight - 10)
 
             'connect with parent if not root
             If Not root Then g.DrawLine(line_pen, X1 + (square / 2), rectangle.Y, X1 + (square / 2), rectangle.Y - 20)
@@ -356,11 +367,16 @@ Public Class PicEntity_H
                 DrawGrabHandle(g, X1 + 10 + rectangleWidth, Y1 + 20 + rectangleHeight)
             End If
 
-            aFont.Dispose()
-            line_pen.Dispose()
-            fill_brush.Dispose()
         Catch ex As Exception
             Throw New Exception("Error drawing PicEntity_H: " & ex.Message)
+        Finally
+            aFont.Dispose()
+            line_pen.Dispose()
+            aFamily.Dispose()
+            format.Dispose()
+            formatString.Dispose()
+            fillBrush.Dispose()
+            textBrush.Dispose()
         End Try
     End Sub
 

@@ -551,7 +551,9 @@ Public Class Picture_FFBD
                         Y2 = inputEnt.Y1 + (square / 2)
                         p2 = New Point(X2, Y2)
                         g.DrawLine(myPen, cx1, cy1, X2, Y2)
-                        g.FillPath(Brushes.Black, GetArrowPath(p2, p1, "Input", dat.mValue.trigger))
+                        Using arrow As Drawing2D.GraphicsPath = GetArrowPath(p2, p1, "Input", dat.mValue.trigger)
+                            g.FillPath(Brushes.Black, arrow)
+                        End Using
                     Next
                     p2 = New Point(cx1, cy1)
                     For Each outputEnt As PicEntity In dat.outputFrom
@@ -559,7 +561,9 @@ Public Class Picture_FFBD
                         Y2 = outputEnt.Y1 + (square / 2)
                         p1 = New Point(X2, Y2)
                         g.DrawLine(myPen, cx1, cy1, X2, Y2)
-                        g.FillPath(Brushes.Black, GetArrowPath(p2, p1, "Output", dat.mValue.trigger))
+                        Using arrow As Drawing2D.GraphicsPath = GetArrowPath(p2, p1, "Output", dat.mValue.trigger)
+                            g.FillPath(Brushes.Black, arrow)
+                        End Using
                     Next
                 Next
                 ' only want to draw the data name below any associations from input-side
@@ -588,6 +592,8 @@ Public Class Picture_FFBD
 
         Catch ex As Exception
             Throw New Exception("Error drawing Picture_FFBD: " & ex.Message)
+        Finally
+            myPen.Dispose()
         End Try
 
     End Sub
@@ -653,7 +659,9 @@ Public Class Picture_FFBD
                 myMatrix.RotateAt(CSng(angle), cP2)
                 arrowPath2.Transform(myMatrix)
                 arrowPath.AddPath(arrowPath2, False)
+                arrowPath2.Dispose()
             End If
+            myMatrix.Dispose()
             Return arrowPath
         Catch ex As Exception
             Throw New Exception("Error getting arrow path: " & ex.Message)
