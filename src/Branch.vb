@@ -282,19 +282,18 @@ Public Class Branch
                 pIndex.Value.Y1 += yShift
                 If pIndex.Value.picElmType = "OR" Then
                     Me.InsertOR(pIndex, yShift)
-                Else
-                    pIndex = pIndex.NextItem
-                    While Not pIndex Is Nothing
-                        ' Later elements are spaced by square, not by the previous element's
-                        ' width.
-                        pIndex.Value.X1 = pIndex.PrevItem.Value.X1 + square
-                        pIndex.Value.Y1 += yShift
-                        If pIndex.Value.picElmType = "OR" Then
-                            Me.InsertOR(pIndex, yShift)
-                        End If
-                        pIndex = pIndex.NextItem
-                    End While
                 End If
+                pIndex = pIndex.NextItem
+                While Not pIndex Is Nothing
+                    ' Later elements are spaced by square, not by the previous element's
+                    ' width.
+                    pIndex.Value.X1 = pIndex.PrevItem.Value.X1 + square
+                    pIndex.Value.Y1 += yShift
+                    If pIndex.Value.picElmType = "OR" Then
+                        Me.InsertOR(pIndex, yShift)
+                    End If
+                    pIndex = pIndex.NextItem
+                End While
             Next
         Catch ex As Exception
             Throw New Exception("Error inserting OR branch: " & ex.Message)
@@ -318,7 +317,11 @@ Public Class Branch
         Dim fFamily As FontFamily = New FontFamily("Arial")
         Dim font As Font = New Font(fFamily, 8, FontStyle.Regular)
         Dim len As SizeF = g.MeasureString(annotation, font)
-        g.DrawString(annotation, font, text_brush, X1 + 30, Y1 + CInt(square / 2) - 20)
+        Using textBrush As SolidBrush = text_brush
+            g.DrawString(annotation, font, textBrush, X1 + 30, Y1 + CInt(square / 2) - 20)
+        End Using
+        font.Dispose()
+        fFamily.Dispose()
     End Sub
     ''' <summary>
     ''' Sets IsSelected on every Entity, OR and Line node and returns the hit node, or Nothing. Only
