@@ -1,6 +1,4 @@
 Imports System.IO
-Imports System.Reflection
-Imports System.Runtime.Serialization
 Imports System.Runtime.Serialization.Formatters.Binary
 Imports OCDb.BO
 
@@ -224,14 +222,14 @@ Imports OCDb.BO
     ''' other type is refused before an object of it is made.
     ''' </summary>
     Friend NotInheritable Class DiagramBinder
-        Inherits SerializationBinder
+        Inherits Runtime.Serialization.SerializationBinder
 
         Public Overrides Function BindToType(ByVal assemblyName As String, ByVal typeName As String) As Type
             Dim t As Type = Nothing
-            If {GetType(Object), GetType(Color), GetType(Picture_Base)}.Any(Function(k) k.Assembly.GetName().Name = New AssemblyName(assemblyName).Name) Then
+            If {GetType(Object), GetType(Color), GetType(Picture_Base)}.Any(Function(k) k.Assembly.GetName().Name = New Reflection.AssemblyName(assemblyName).Name) Then
                 t = Type.GetType(typeName & ", " & assemblyName, False)
             End If
-            If t Is Nothing OrElse Not Admitted(t) Then Throw New SerializationException("The stored diagram holds a type that no diagram has: " & typeName)
+            If t Is Nothing OrElse Not Admitted(t) Then Throw New Runtime.Serialization.SerializationException("The stored diagram holds a type that no diagram has: " & typeName)
             Return t
         End Function
 

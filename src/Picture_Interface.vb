@@ -295,7 +295,7 @@ Imports System.Runtime.Serialization.Formatters.Binary
         Dim bin_file_writer As New BinaryWriter(tmp_stream)
 
         Try
-            Dim formatter As New BinaryFormatter
+            Dim formatter As New BinaryFormatter With {.Binder = New DiagramBinder}
             curObject.GetDiagram(bin_file_writer, diagramType)
             tmp_stream.Seek(0, SeekOrigin.Begin)
 
