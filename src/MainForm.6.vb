@@ -37,7 +37,12 @@ Partial Public Class MainForm
         Dim labelText As String
 
         Try
+            ' The old page's controls are disposed once detached, so their handles are freed.
+            Dim oldControls = SplitContainer2.Panel1.Controls.Cast(Of Control).ToArray()
             SplitContainer2.Panel1.Controls.Clear()
+            For Each oldControl As Control In oldControls
+                oldControl.Dispose()
+            Next
             For Each key As String In currentObject.properties.Keys
 
                 If IsValid(key) = True Then
@@ -288,10 +293,11 @@ Partial Public Class MainForm
                 End If
             End If
         Catch ex As Exception
-            ' Only a blank Number is reported. Any other exception ends the update without a
-            ' message.
-            If currentProps("Number") = "" Then
+            ' A blank Number gets its own message; any other failure shows the error's message.
+            If currentProps IsNot Nothing AndAlso currentProps("Number") = "" Then
                 MsgBox("The Number field cannot be blank", MsgBoxStyle.Critical, "Number Error")
+            Else
+                MsgBox("Error saving record: " + ex.Message, MsgBoxStyle.Critical, "Error")
             End If
         End Try
     End Sub
@@ -309,6 +315,7 @@ Partial Public Class MainForm
 
         Try
             pnlRel.Controls.Remove(treeRel)
+            If treeRel IsNot Nothing Then treeRel.Dispose()
             ' A new tree replaces the old one on each load. Assigning to the WithEvents field
             ' reconnects the Handles-clause handlers, such as AfterSelect, to the new tree.
             treeRel = New TreeView()
@@ -361,6 +368,7 @@ Partial Public Class MainForm
 
             pnlRel.Controls.Add(treeRel)
             pnlChoice.Controls.Remove(treeChoice)
+            If treeChoice IsNot Nothing Then treeChoice.Dispose()
             treeChoice = New TreeView
             treeChoice.ImageList = treeImageList
             treeChoice.Dock = DockStyle.Fill

@@ -175,6 +175,9 @@ endFunction:
             ' scrolling the selection.
             Dim mEvent As New MouseEventArgs(e.Button, e.Clicks, e.X, e.Y, Delta:=0)
             MyBase.OnMouseWheel(mEvent)
+            ' The flag is cleared once this wheel message is handled, so a turn that changed
+            ' nothing does not revert the next selection.
+            BeginInvoke(New MethodInvoker(Sub() _onMouseWheel = False))
 
         End Sub
 

@@ -100,7 +100,7 @@ Public Class PropertyPageJobTests
     End Sub
 
     <Fact>
-    Public Sub BlankNumberIsRefused()
+    Public Sub BlankOrBadNumberIsRefusedWithAMessage()
         Dim f = OpenItem(True)
         Try
             Page(f, "txtNumber").Text = ""
@@ -109,6 +109,38 @@ Public Class PropertyPageJobTests
             Assert.Equal({"The Number field cannot be blank"}, seen)
             Assert.Equal({"1", "Item 1"}, {Stored("Number"), Stored("Name")})
             Assert.Equal("1: Item 1", Item(f).Text)
+
+            ' Any other failure to save is shown too, so the edit is not lost unnoticed (issue 31).
+            Page(f, "txtNumber").Text = "1.a"
+            seen = Dialogs.Answering(DialogResult.OK, Sub() Raise(Page(f, "txtNumber"), "OnKeyPress", New KeyPressEventArgs(ChrW(13))))
+            Assert.StartsWith("Error saving record: ", Assert.Single(seen))
+            Assert.Equal({"1", "Item 1"}, {Stored("Number"), Stored("Name")})
+        Finally
+            f.Dispose()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub ReloadingThePageDisposesItsOldControlsAndAWheelLeavesTheNextPick()
+        Dim f = OpenItem(True)
+        Try
+            ' A drop-down's change reloads the page; the controls it replaces are disposed (issue 31).
+            Dim oldName = Page(f, "txtName")
+            Dim oldOwner = Page(f, "cmbOwner")
+            CType(oldOwner, ComboBox).SelectedItem = "Alice"
+            Assert.Equal("Alice", Stored("cmbOwner"))
+            Assert.True(oldName.IsDisposed)
+            Assert.True(oldOwner.IsDisposed)
+
+            ' A wheel turn that changes nothing does not swallow the next pick and its event (issue 31).
+            Dim owner = CType(Page(f, "cmbOwner"), ComboBox)
+            Dim picked = 0
+            AddHandler owner.SelectedIndexChanged, Sub(a, b) picked += 1
+            Raise(owner, "OnMouseWheel", New MouseEventArgs(MouseButtons.None, 0, 5, 5, -120))
+            Application.DoEvents()
+            owner.SelectedItem = "Bob"
+            Assert.Equal("Bob", Stored("cmbOwner"))
+            Assert.Equal(1, picked)
         Finally
             f.Dispose()
         End Try
