@@ -384,7 +384,7 @@ Partial Public Class MainForm
     End Sub
 
     Private Sub lstFields_SelectedValueChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles lstFields.SelectedValueChanged
-        Dim selected As String = lstFields.SelectedItems.Item(0)
+        Dim selected As String = If(lstFields.SelectedItems.Count = 0, "*", lstFields.SelectedItems.Item(0))
         For i As Integer = 1 To lstFields.SelectedItems.Count - 1
             selected = selected & (", " & lstFields.SelectedItems.Item(i))
         Next
@@ -392,7 +392,7 @@ Partial Public Class MainForm
     End Sub
 
     Private Sub txtCriteria_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtCriteria.TextChanged
-        Dim selected As String = lstFields.SelectedItems.Item(0)
+        Dim selected As String = If(lstFields.SelectedItems.Count = 0, "*", lstFields.SelectedItems.Item(0))
         For i As Integer = 1 To lstFields.SelectedItems.Count - 1
             selected = selected & (", " & lstFields.SelectedItems.Item(i))
         Next

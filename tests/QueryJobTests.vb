@@ -90,11 +90,12 @@ Public Class QueryJobTests
             Choose(frm.cmbCategory, "Requirement")
             Assert.Equal({"ID", "Number", "Name", "Description", "Number1", "Number2", "Number3", "Number4", "Number5", "Number6"}, frm.lstFields.Items.Cast(Of String))
             Assert.Equal("SELECT * FROM Requirement", frm.lblSQL.Text)
-            Try
-                frm.lstFields.ClearSelected()
-            Catch ex As ArgumentOutOfRangeException
-                ' lstFields_SelectedValueChanged reads SelectedItems(0) of an empty selection.
-            End Try
+            ' With no field selected the label and the criteria box show "*" (issue 31: they threw).
+            frm.lstFields.ClearSelected()
+            Assert.Equal("SELECT * FROM Requirement", frm.lblSQL.Text)
+            frm.txtCriteria.Text = "Number = '2'"
+            Assert.Equal("SELECT * FROM Requirement WHERE Number = '2'", frm.lblSQL.Text)
+            frm.txtCriteria.Text = ""
             Assert.Equal({"You must select at least one field."}, Dialogs.Answering(DialogResult.OK, Sub() frm.btnSQL.PerformClick()))
 
             ' Empty WHERE and ORDER BY: every row, in Number1..Number6 order.
