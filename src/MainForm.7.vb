@@ -456,9 +456,10 @@ Partial Public Class MainForm
             Else
                 objExcel.HideAlerts()
             End If
-            objExcel.Release()
         Catch ex As Exception
             MsgBox("Error saving Excel file: " & ex.Message, MsgBoxStyle.Critical, "Error")
+        Finally
+            objExcel.Release()
         End Try
 
     End Sub

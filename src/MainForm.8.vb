@@ -15,7 +15,7 @@ Partial Public Class MainForm
 #Region " SQL "
     Private Sub btnExcelSQL_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnExcelSQL.Click
         ' The export object is created before the dialog, so Release is also called when the user
-        ' cancels. HideAlerts runs first in that case.
+        ' cancels or the save fails. HideAlerts runs first on cancel.
         Dim excelx As New ExcelExport(dgvSQL)
         Try
             If dlgSaveExcel.ShowDialog = DialogResult.OK Then
@@ -23,9 +23,10 @@ Partial Public Class MainForm
             Else
                 excelx.HideAlerts()
             End If
-            excelx.Release()
         Catch ex As Exception
             MsgBox("Error saving Excel file: " & ex.Message, MsgBoxStyle.Critical, "Error")
+        Finally
+            excelx.Release()
         End Try
     End Sub
 #End Region
@@ -135,9 +136,10 @@ endFunction:
             Else
                 excelx.HideAlerts()
             End If
-            excelx.Release()
         Catch ex As Exception
             MsgBox("Error saving Excel file: " & ex.Message, MsgBoxStyle.Critical, "Error")
+        Finally
+            excelx.Release()
         End Try
     End Sub
 
