@@ -152,74 +152,78 @@ Partial Public Class MainForm
                                 capability.RemoveAt(pos)
                             End SyncLock
 
-                            Dim node As TreeNode
-                            ' The type nodes are the direct children of the root node, and each
-                            ' Tag holds the listType.
-                            For Each node In treeCapability.Nodes(0).Nodes
-                                If node.Tag = n Then  '-allocation type node
-                                    Dim count As Integer
-                                    For count = 0 To listE.Count - 1
+                            ' Tree nodes may be read and changed only on the form's thread, so this thread
+                            ' waits there while the tree is brought in line with the new list.
+                            Me.Invoke(New MethodInvoker(Sub()
+                                Dim node As TreeNode
+                                ' The type nodes are the direct children of the root node, and each
+                                ' Tag holds the listType.
+                                For Each node In treeCapability.Nodes(0).Nodes
+                                    If node.Tag = n Then  '-allocation type node
+                                        Dim count As Integer
+                                        For count = 0 To listE.Count - 1
 
-                                        '--check to see if this element is already in the tree
-                                        Dim nodeCheckResult As Boolean = False
-                                        Dim arrParents As List(Of String()) = listE(count).GetParents
-                                        Dim n2 As TreeNode
-                                        For Each n2 In node.Nodes
-                                            NodeCheck(n2, listE(count).properties, nodeCheckResult, node, arrParents)
+                                            '--check to see if this element is already in the tree
+                                            Dim nodeCheckResult As Boolean = False
+                                            Dim arrParents As List(Of String()) = listE(count).GetParents
+                                            Dim n2 As TreeNode
+                                            For Each n2 In node.Nodes
+                                                NodeCheck(n2, listE(count).properties, nodeCheckResult, node, arrParents)
+                                            Next
+
+                                            ' A node is built only when no existing node under this
+                                            ' type matched the element.
+                                            If nodeCheckResult = False Then
+                                                Dim elementNode As New TreeNode
+                                                elementNode.ContextMenuStrip = Me.mnuAddNode
+                                                ' The node text shows the Number, or the ID while Show
+                                                ' UID is checked. The Tag is always the ID.
+                                                If ShowUIDToolStripMenuItem.CheckState = CheckState.Unchecked Then
+                                                    elementNode.Text = listE(count).properties("Number") & ": " & listE(count).properties("Name")
+                                                Else
+                                                    elementNode.Text = CStr(listE(count).properties("ID")) & ": " & listE(count).properties("Name")
+                                                End If
+                                                elementNode.Tag = listE(count).properties("ID")
+                                                '--use the number when checking for level in the tree:
+                                                Dim strNumber As String = listE(count).properties("Number")
+
+                                                elementNode.ImageIndex = 2
+                                                elementNode.SelectedImageIndex = 2
+                                                If strNumber.Contains(".") Then
+                                                    ' The parent number is every dotted part but the
+                                                    ' last, e.g. "1.2.3" gives "1.2" and the node is
+                                                    ' placed under "1.2". Numbers without a dot
+                                                    ' go straight under the type node.
+                                                    Dim arrNumbers() As String = Split(strNumber, ".")
+                                                    Dim reverseNumber As String = ""
+                                                    Dim count2 As Integer
+                                                    For count2 = 0 To arrNumbers.Length - 2
+                                                        reverseNumber = reverseNumber & arrNumbers(count2) & "."
+                                                    Next
+                                                    reverseNumber = reverseNumber.Substring(0, reverseNumber.Length - 1)
+
+                                                    AddNewNode(node, reverseNumber, elementNode)
+                                                Else
+                                                    AddNodes(node, elementNode)
+                                                End If
+                                            End If
+
                                         Next
 
-                                        ' A node is built only when no existing node under this
-                                        ' type matched the element.
-                                        If nodeCheckResult = False Then
-                                            Dim elementNode As New TreeNode
-                                            elementNode.ContextMenuStrip = Me.mnuAddNode
-                                            ' The node text shows the Number, or the ID while Show
-                                            ' UID is checked. The Tag is always the ID.
-                                            If ShowUIDToolStripMenuItem.CheckState = CheckState.Unchecked Then
-                                                elementNode.Text = listE(count).properties("Number") & ": " & listE(count).properties("Name")
-                                            Else
-                                                elementNode.Text = CStr(listE(count).properties("ID")) & ": " & listE(count).properties("Name")
-                                            End If
-                                            elementNode.Tag = listE(count).properties("ID")
-                                            '--use the number when checking for level in the tree:
-                                            Dim strNumber As String = listE(count).properties("Number")
+                                        '--delete logic:  traverse the tree nodes to see whether the allocations still exist
+                                        Dim n3 As TreeNode
+                                        ' The tree is checked against the new list, and nodes whose
+                                        ' elements are no longer in it are removed.
+                                        For Each n3 In New ArrayList(node.Nodes)
+                                            RemoveNode(n3, listE)
+                                        Next
 
-                                            elementNode.ImageIndex = 2
-                                            elementNode.SelectedImageIndex = 2
-                                            If strNumber.Contains(".") Then
-                                                ' The parent number is every dotted part but the
-                                                ' last, e.g. "1.2.3" gives "1.2" and the node is
-                                                ' placed under "1.2". Numbers without a dot
-                                                ' go straight under the type node.
-                                                Dim arrNumbers() As String = Split(strNumber, ".")
-                                                Dim reverseNumber As String = ""
-                                                Dim count2 As Integer
-                                                For count2 = 0 To arrNumbers.Length - 2
-                                                    reverseNumber = reverseNumber & arrNumbers(count2) & "."
-                                                Next
-                                                reverseNumber = reverseNumber.Substring(0, reverseNumber.Length - 1)
-
-                                                AddNewNode(node, reverseNumber, elementNode)
-                                            Else
-                                                AddNodes(node, elementNode)
-                                            End If
-                                        End If
-
-                                    Next
-
-                                    '--delete logic:  traverse the tree nodes to see whether the allocations still exist
-                                    Dim n3 As TreeNode
-                                    ' The tree is checked against the new list, and nodes whose
-                                    ' elements are no longer in it are removed.
-                                    For Each n3 In New ArrayList(node.Nodes)
-                                        RemoveNode(n3, listE)
-                                    Next
-
-                                    ' One type node is handled for each type, so the search stops
-                                    ' at the first match.
-                                    Exit For
-                                End If
-                            Next
+                                        ' One type node is handled for each type, so the search stops
+                                        ' at the first match.
+                                        Exit For
+                                    End If
+                                Next
+                            End Sub))
 
                         End If
 

@@ -181,6 +181,35 @@ Public Class PreferencesJobTests
     End Sub
 
     <Fact>
+    Public Sub PollOnTheTimersThreadChangesTheTreeOnlyOnTheFormsThread()
+        Dim ids As Dictionary(Of String, Integer) = Nothing
+        Dim cn = PollingProject(1800, ids)
+        Dim frm = TestApp.ShowMainForm()
+        Try
+            frm.treeCapability.ExpandAll()
+            Dim t = frm.treeCapability
+            Dim safe = GetType(MainForm).GetField("safeToCloseMainForm", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+            ' Another client swaps the numbers of 1 and 2 while this user drags 2 below 3, as the
+            ' timer's thread polls: the poll must see the tree as the drag left it.
+            For Each renumber In {({"1", "2"}), ({"1.1", "2.1"}), ({"1.2", "2.2"}), ({"2", "1"})}
+                Item(cn, ids(renumber(0))).UpdateRecord(New Dictionary(Of String, Object) From {{"Number", renumber(1)}, {"Name", "Item " & renumber(0)}})
+            Next
+            frm.pollThread.Change(0, Threading.Timeout.Infinite)
+            Dim watch = Stopwatch.StartNew()
+            Do While CBool(safe.GetValue(frm)) AndAlso watch.ElapsedMilliseconds < 10000
+                Threading.Thread.Sleep(10)
+            Loop
+            Threading.Thread.Sleep(1500)
+            Dim items = t.Nodes(0).Nodes(0).Nodes
+            Assert.Empty(TreeJobTests.Drop(t, items(1), items(2), 0))
+            Assert.Empty(Dialogs.Answering(DialogResult.OK, Sub() Pump(5000, Function() CBool(safe.GetValue(frm)))))
+            Assert.Equal({"1: Item 2", "2: Item 1", "  2.1: Item 1.1", "  2.2: Item 1.2", "3: Item 3"}, Tree(frm))
+        Finally
+            CloseForm(frm)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub PollingTurnedOffStopsAndTurnedOnResumes()
         Dim ids As Dictionary(Of String, Integer) = Nothing
         Dim cn = PollingProject(1, ids)

@@ -53,7 +53,7 @@ Public Class TreeJobTests
     End Function
 
     ''' <summary>Drags drag over target and drops it there, keys as DragEventArgs.KeyState (8 Ctrl, 32 Alt).</summary>
-    Private Shared Function Drop(ByVal t As TreeView, ByVal drag As TreeNode, ByVal target As TreeNode, ByVal keys As Integer) As List(Of String)
+    Friend Shared Function Drop(ByVal t As TreeView, ByVal drag As TreeNode, ByVal target As TreeNode, ByVal keys As Integer) As List(Of String)
         Dim data As New DataObject(drag)
         target.EnsureVisible()
         Dim p = t.PointToScreen(New Drawing.Point(target.Bounds.X + 2, target.Bounds.Y + target.Bounds.Height \ 2))
