@@ -86,6 +86,12 @@ Partial Public Class MainForm
 
             Else  'Doesnt have any parents
                 strNumDots = Split(thisNode.Text, ":")
+                ' With Show UID on the label shows the ID, so the number the node stands for is its
+                ' parent record's number and the last part of the new one: it differs only when the
+                ' item has moved to another parent.
+                If ShowUIDToolStripMenuItem.CheckState = CheckState.Checked Then
+                    strNumDots(0) = If(IsNumeric(thisNode.Parent.Tag), GetCurrentObject(thisNode.Parent)?.properties("Number") & ".", "") & Split(properties.Item("Number"), ".").Last()
+                End If
                 If strNumDots(0) <> CStr(properties.Item("Number")) Then 'Number has been changed
                     'need to move the node/s
                     strNum = Split(properties.Item("Number"), ".")
@@ -207,10 +213,11 @@ Partial Public Class MainForm
             If node IsNot Nothing Then Exit For
         Next
         If node Is Nothing Then
-            ' The match is on the text before the first colon, so it follows what the tree shows:
-            ' the Number, or the ID when ShowUID is checked. Descendants are searched first, and
+            ' The match is on the Number: the text before the first colon, or the record's Number
+            ' when ShowUID is checked and the text shows the ID. Descendants are searched first, and
             ' Nothing is returned when no node matches.
             strNumDots = Split(topNode.Text, ":")
+            If ShowUIDToolStripMenuItem.CheckState = CheckState.Checked AndAlso IsNumeric(topNode.Tag) Then strNumDots(0) = CStr(GetCurrentObject(topNode)?.properties("Number"))
             If strNumDots(0) = parentNum Then
                 node = topNode
             End If
@@ -359,6 +366,7 @@ Partial Public Class MainForm
             load.Dispose()
 
         Catch ex As Exception
+            load.Dispose()
             MsgBox("Error loading capability: " & ex.Message, MsgBoxStyle.Critical)
         End Try
 
@@ -440,6 +448,8 @@ Partial Public Class MainForm
             treeCapability.Nodes(0).Expand()
 
         Catch ex As Exception
+            load.Dispose()
+            Me.Cursor = Cursors.Default
             MsgBox("Error refreshing tree: " & ex.Message, MsgBoxStyle.Critical)
         End Try
     End Sub
@@ -471,6 +481,7 @@ Partial Public Class MainForm
                     childNode.Tag = item(0)
 
                     'find the object that corresponds to this.
+                    childobject = Nothing
                     For i As Integer = 0 To capabilityNodes.Count - 1
                         If capabilityNodes.Item(i).properties.Item("ID") = item(0) Then
                             childobject = capabilityNodes.Item(i)
@@ -479,8 +490,9 @@ Partial Public Class MainForm
 
                     ' The item's whole subtree is built before the node is added, so the icon
                     ' choice below sees its final child count. The structure below an item must
-                    ' have no cycles, because each related item is expanded again here.
-                    AddChildNodes(childNode, childobject, capabilityNodes)
+                    ' have no cycles, because each related item is expanded again here. An item
+                    ' missing from the list (added since it was loaded) gets no subtree.
+                    If childobject IsNot Nothing Then AddChildNodes(childNode, childobject, capabilityNodes)
 
                     'regardless of the sub children count
                     'set the image according to whether the class node has subnode entities.
@@ -530,7 +542,7 @@ Partial Public Class MainForm
             If Not parentTag = "Null" Then
                 record.SetComprisedBy(parentTag)
             Else
-                If IsNumeric(treeCapability.SelectedNode.Tag) Then
+                If IsNumeric(treeCapability.SelectedNode?.Tag) Then
                     record.SetComprisedBy(treeCapability.SelectedNode.Tag)
                 End If
             End If

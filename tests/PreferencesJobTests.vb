@@ -181,6 +181,29 @@ Public Class PreferencesJobTests
     End Sub
 
     <Fact>
+    Public Sub PollWithShowUIDOnPutsEachItemUnderItsParent()
+        Dim ids As Dictionary(Of String, Integer) = Nothing
+        Dim cn = PollingProject(1800, ids)
+        Dim frm = TestApp.ShowMainForm()
+        Try
+            frm.ShowUIDToolStripMenuItem.PerformClick()
+            ' Another client: a rename, a new child of 1, and 1.2 moved under 2 as 2.1.
+            Item(cn, ids("2")).UpdateRecord(New Dictionary(Of String, Object) From {{"Number", "2"}, {"Name", "Renamed"}})
+            Dim child As New Entity(New Dictionary(Of String, Object) From {{"entityType", "Capability"}, {"Number", "1.3"}, {"Name", "Item 1.3"}, {"Description", ""}}, cn)
+            child.CreateRecord()
+            child.SetComprisedBy(ids("1"))
+            Item(cn, ids("1.2")).UpdateRecord(New Dictionary(Of String, Object) From {{"Number", "2.1"}, {"Name", "Item 1.2"}})
+            Item(cn, ids("1.2")).DeleteComprisedByParent(ids("1"))
+            Item(cn, ids("1.2")).SetComprisedBy(ids("2"))
+            Assert.Empty(Dialogs.Answering(DialogResult.OK, Sub() frm.PollTimer(Nothing)))
+            Assert.Equal({ids("1") & ": Item 1", "  " & ids("1.1") & ": Item 1.1", "  " & CInt(child.properties("ID")) & ": Item 1.3",
+                          ids("2") & ": Renamed", "  " & ids("1.2") & ": Item 1.2", ids("3") & ": Item 3"}, Tree(frm))
+        Finally
+            CloseForm(frm)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub PollOnTheTimersThreadChangesTheTreeOnlyOnTheFormsThread()
         Dim ids As Dictionary(Of String, Integer) = Nothing
         Dim cn = PollingProject(1800, ids)
