@@ -381,7 +381,7 @@ Partial Public Class MainForm
                         For Each cNode As TreeNode In treeCapability.Nodes(0).Nodes
                             If cNode.Tag = currentEntity.properties("entityType") Then
                                 ' we have a capabilities category node now - may also have other types
-                                For Each tn As TreeNode In cNode.Nodes
+                                For Each tn As TreeNode In New ArrayList(cNode.Nodes)
                                     DeleteClones(tn, currentEntity.properties("ID"))
                                 Next
                                 Exit For
@@ -404,8 +404,8 @@ Partial Public Class MainForm
     Private Sub DeleteClones(ByVal thisNode As TreeNode, ByVal ID As Integer)
         Try
             ' Children are visited before this node is checked, so matches anywhere in the subtree
-            ' are reached.
-            For Each tn As TreeNode In thisNode.Nodes
+            ' are reached. A copy of the collection is walked, as a match removes itself from it.
+            For Each tn As TreeNode In New ArrayList(thisNode.Nodes)
                 DeleteClones(tn, ID)
             Next
             If thisNode.Tag = ID Then

@@ -227,10 +227,11 @@ Partial Public Class MainForm
                 End While
                 Dim droppedCapability As String = CType(p.Parent.Tag, String)
                 Dim q As TreeNode = dragNode
-                While IsNumeric(q.Parent.Tag)
+                While q.Parent IsNot Nothing AndAlso IsNumeric(q.Parent.Tag)
                     q = q.Parent
                 End While
-                Dim draggedCapability As String = CType(q.Parent.Tag, String)
+                ' A node of no category (the top of its tree) matches none.
+                Dim draggedCapability As String = CType(q.Parent?.Tag, String)
                 If droppedCapability <> draggedCapability Then
                     e.Effect = DragDropEffects.None
                 Else

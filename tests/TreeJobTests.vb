@@ -192,6 +192,27 @@ Public Class TreeJobTests
             Assert.Empty(Nodes(f, "2.2: Item 2.2"))
             Assert.Equal({"1: Item 1", "2: Item 2", "2.1: Item 2.1"}, Rows())
             Assert.Equal({"2>2.1"}, Links())
+
+            ' A copy that is the first of its parent's children goes, and so does the copy under
+            ' its next sibling.
+            For Each added In TestApp.AddItems(cn, "Capability", "3", "3.1", "3.2")
+                ids(added.Key) = added.Value
+            Next
+            Link("3.2", "3.1")
+            Link("2", "3.1")
+            Click(f.refreshTreeCapability)
+            t.ExpandAll()
+            t.SelectedNode = Nodes(f, "3.1: Item 3.1").Single(Function(n) n.Parent.Text = "2: Item 2")
+            Assert.Equal(3, Nodes(f, "3.1: Item 3.1").Count)
+            Assert.Equal(2, Clicking(DialogResult.Yes, f.deleteNode, Sub(d)
+                                                                         If Dialogs.TextOf(d).StartsWith("All copies") Then
+                                                                             d.DialogResult = DialogResult.OK
+                                                                             d.Hide()
+                                                                         End If
+                                                                     End Sub).Count)
+            Assert.Empty(Nodes(f, "3.1: Item 3.1"))
+            Assert.Equal({"3.2: Item 3.2"}, Children(Node(f, "3: Item 3")))
+            Assert.Equal({"1: Item 1", "2: Item 2", "2.1: Item 2.1", "3: Item 3", "3.2: Item 3.2"}, Rows())
         Finally
             f.Dispose()
         End Try
@@ -262,6 +283,14 @@ Public Class TreeJobTests
             Assert.Equal({"1.2.1: Item 3", "1.3: Item 2.1"}, Children(Node(f, "1.2: Item 2.2")))
             Assert.Equal(2, Nodes(f, "1.3: Item 2.1").Count)
             Assert.Contains("1.2>1.3", Links())
+
+            ' The top node of another tree is no item of a category: it is refused, and nothing moves.
+            Using other As New TreeView
+                other.Nodes.Add("Other")
+                Assert.Empty(Drop(t, other.Nodes(0), Node(f, "1.2.1: Item 3"), 0))
+            End Using
+            Assert.Equal({"1.2.1: Item 3", "1.3: Item 2.1"}, Children(Node(f, "1.2: Item 2.2")))
+            Assert.Empty(Nodes(f, "Other"))
         Finally
             f.Dispose()
         End Try
