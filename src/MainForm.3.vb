@@ -386,8 +386,10 @@ Partial Public Class MainForm
             Me.Cursor = Cursors.WaitCursor
 
             ' This waits, polling every half second, until safeToCloseMainForm is True before the
-            ' tree is cleared and rebuilt.
+            ' tree is cleared and rebuilt. A running poll changes the tree on this thread, so its
+            ' calls are let through meanwhile.
             While safeToCloseMainForm = False
+                Application.DoEvents()
                 Thread.Sleep(500)
             End While
 

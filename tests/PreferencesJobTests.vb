@@ -227,6 +227,24 @@ Public Class PreferencesJobTests
             Assert.Empty(TreeJobTests.Drop(t, items(1), items(2), 0))
             Assert.Empty(Dialogs.Answering(DialogResult.OK, Sub() Pump(5000, Function() CBool(safe.GetValue(frm)))))
             Assert.Equal({"1: Item 2", "2: Item 1", "  2.1: Item 1.1", "  2.2: Item 1.2", "3: Item 3"}, Tree(frm))
+
+            ' Refresh Tree while a poll waits to change the tree lets the poll end, then rebuilds.
+            Item(cn, ids("3")).UpdateRecord(New Dictionary(Of String, Object) From {{"Number", "3"}, {"Name", "Renamed"}})
+            frm.pollThread.Change(0, Threading.Timeout.Infinite)
+            watch.Restart()
+            Do While CBool(safe.GetValue(frm)) AndAlso watch.ElapsedMilliseconds < 10000
+                Threading.Thread.Sleep(10)
+            Loop
+            Threading.Thread.Sleep(1500)
+            Dim hung = False
+            Dim watchdog As New Threading.Timer(Sub()
+                                                    hung = True
+                                                    safe.SetValue(frm, True)
+                                                End Sub, Nothing, 10000, Threading.Timeout.Infinite)
+            Assert.Empty(Dialogs.Answering(DialogResult.OK, Sub() TreeJobTests.Click(frm.refreshTreeCapability)))
+            watchdog.Dispose()
+            Assert.False(hung)
+            Assert.Equal({"1: Item 2", "2: Item 1", "  2.1: Item 1.1", "  2.2: Item 1.2", "3: Renamed"}, Tree(frm))
         Finally
             CloseForm(frm)
         End Try

@@ -30,7 +30,7 @@ Public Class TreeJobTests
     End Sub
 
     ''' <summary>A click on an item of the tree's context menu (Mono raises ItemClicked from the mouse only).</summary>
-    Private Shared Sub Click(ByVal item As ToolStripItem)
+    Friend Shared Sub Click(ByVal item As ToolStripItem)
         GetType(ToolStrip).GetMethod("OnItemClicked", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(item.Owner, {New ToolStripItemClickedEventArgs(item)})
     End Sub
 
