@@ -40,7 +40,12 @@ Partial Public Class MainForm
 
     Private Sub DisplayCategoryName(ByVal categoryName As String)
         Try
+            ' The old page's controls are disposed once detached, so their handles are freed.
+            Dim oldControls = SplitContainer2.Panel1.Controls.Cast(Of Control).ToArray()
             SplitContainer2.Panel1.Controls.Clear()
+            For Each oldControl As Control In oldControls
+                oldControl.Dispose()
+            Next
             Dim labels() As String, catLabel As String, lbl As Label
             Dim I As Integer
             lbl = New Label

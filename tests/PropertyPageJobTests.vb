@@ -141,6 +141,12 @@ Public Class PropertyPageJobTests
             owner.SelectedItem = "Bob"
             Assert.Equal("Bob", Stored("cmbOwner"))
             Assert.Equal(1, picked)
+
+            ' So does the category node's heading, which takes the page's place.
+            Dim oldNumber = Page(f, "txtNumber")
+            f.treeCapability.SelectedNode = Item(f).Parent
+            Assert.NotNull(Page(f, "lblCategory"))
+            Assert.True(oldNumber.IsDisposed)
         Finally
             f.Dispose()
         End Try
