@@ -36,7 +36,13 @@ Public Class PreferencesJobTests
     End Function
 
     Friend Shared Sub CloseForm(ByVal frm As MainForm)
+        ' As closing asks: a poll that runs (or starts) now ends without restarting the timer, and is
+        ' let end (it works on this thread through Invoke) before the form goes.
+        Dim field = Function(name As String) GetType(MainForm).GetField(name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+        field("closePollThread").SetValue(frm, True)
         If frm.pollThread IsNot Nothing Then frm.pollThread.Dispose()
+        Pump(200)
+        Pump(10000, Function() frm.IsDisposed OrElse CBool(field("safeToCloseMainForm").GetValue(frm)))
         frm.Dispose()
     End Sub
 
