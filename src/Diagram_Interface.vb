@@ -389,10 +389,9 @@ Public Class Diagram_Interface
                 For Each itm3 As Entity In startChildren
                     linksChildren = itm3.GetChildren("Connects", False)
                     For Each itm4 As Entity In linksChildren
-                        ' The test is a plain string prefix. With startNum "1.2", the targets
-                        ' "1.2.5", "1" and "1.2" are skipped, and so is "1.23", because it starts
-                        ' with the same three characters.
-                        If (Len(itm4.properties("Number")) > Len(startNum) AndAlso itm4.properties("Number").Substring(0, Len(startNum)) = startNum) Or (Len(itm4.properties("Number")) <= Len(startNum) AndAlso itm4.properties("Number") = startNum.Substring(0, Len(itm4.properties("Number")))) Then
+                        ' The prefix test is made on whole segments. With startNum "1.2", the
+                        ' targets "1.2.5", "1" and "1.2" are skipped, but "1.23" is not.
+                        If (itm4.properties("Number") & ".").StartsWith(startNum & ".") Or (startNum & ".").StartsWith(itm4.properties("Number") & ".") Then
                             'Skip
                         Else
                             If Not refLst.Contains(itm4) And Not addList.Contains(itm4) Then
@@ -445,15 +444,15 @@ Public Class Diagram_Interface
 
     Private Sub InterfaceDiagram_FormClosing(ByVal sender As System.Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
 
-        Dim parent As Entity
-
-        parent = Main.frm.GetCurrentObject(parentNode)
-        ' The wheel handler resizes a selected entity instead of zooming. The zoom steps below
-        ' only scale the view when this call leaves nothing selected.
-        mPicture.SelectObjectAt(0, 0)
+        Dim parent As Entity = Nothing
 
         'Save the diagram to the database
         Try
+            parent = Main.frm.GetCurrentObject(parentNode)
+            ' The wheel handler resizes a selected entity instead of zooming, so nothing is left
+            ' selected for the zoom steps below, not even an element lying at the origin.
+            mPicture.SelectObjectAt(0, 0)
+            If mPicture.SelectedElement IsNot Nothing Then mPicture.SelectedElement.Value.IsSelected = False : mPicture.SelectedElement = Nothing
             If writePerm Then
                 ' Hidden first so the user does not see the zoom steps while the window closes.
                 Me.Visible = False
@@ -475,7 +474,11 @@ Public Class Diagram_Interface
             ' The file is written to the preferences diagram path as tablename + pictureType +
             ' "Fig" + Number + ".jpg" and is overwritten on every close. This runs even if the
             ' database save failed.
-            If writePerm Then GetControlImage(picCanvas).Save(IO.Path.Combine(Main.frm.prefs.diagramPath, parent.tablename + mPicture.pictureType + "Fig" & parent.properties("Number") & ".jpg"), System.Drawing.Imaging.ImageFormat.Jpeg)
+            If writePerm Then
+                Using img As Bitmap = GetControlImage(picCanvas)
+                    img.Save(IO.Path.Combine(Main.frm.prefs.diagramPath, parent.tablename + mPicture.pictureType + "Fig" & parent.properties("Number") & ".jpg"), System.Drawing.Imaging.ImageFormat.Jpeg)
+                End Using
+            End If
         Catch
             MessageBox.Show("Error saving diagram images." & vbCrLf & "Check in 'Edit | Preferences' that you are saving the diagrams to a writeable directory.", "Save Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
@@ -517,17 +520,26 @@ Public Class Diagram_Interface
             If SaveImageFileDialog.ShowDialog() = DialogResult.OK Then
                 Dim argIn As New MouseEventArgs(MouseButtons.Middle, 0, 0, 0, 120)
                 Dim argOut As New MouseEventArgs(MouseButtons.Middle, 0, 0, 0, -120)
-                ' The view is zoomed in for a larger bitmap and then zoomed back out. The scale
-                ' returns to its starting value only when all eight steps pass the limits in the
-                ' wheel handler.
+                Dim steps As Integer = 0
+                ' The view is zoomed in for a larger bitmap and then zoomed back out by the steps
+                ' the wheel handler took, also when the save fails. Nothing is left selected, as
+                ' the wheel would resize a selected entity instead of zooming.
+                If mPicture.SelectedElement IsNot Nothing Then mPicture.SelectedElement.Value.IsSelected = False : mPicture.SelectedElement = Nothing
                 For ij As Integer = 0 To 3
+                    Dim scale As Single = X.Elements(0)
                     Call picCanvas_MouseWheel(sender, argIn)
+                    If X.Elements(0) <> scale Then steps += 1
                 Next
-                ' The image is always written in JPEG format, whichever filter is chosen.
-                GetControlImage(picCanvas).Save(SaveImageFileDialog.FileName, System.Drawing.Imaging.ImageFormat.Jpeg)
-                For ij As Integer = 0 To 3
-                    Call picCanvas_MouseWheel(sender, argOut)
-                Next
+                Try
+                    ' The image is always written in JPEG format, whichever filter is chosen.
+                    Using img As Bitmap = GetControlImage(picCanvas)
+                        img.Save(SaveImageFileDialog.FileName, System.Drawing.Imaging.ImageFormat.Jpeg)
+                    End Using
+                Finally
+                    For ij As Integer = 1 To steps
+                        Call picCanvas_MouseWheel(sender, argOut)
+                    Next
+                End Try
             End If
 
         Catch ex As Exception
@@ -753,7 +765,9 @@ Public Class Diagram_Interface
                     Me.Cursor = Cursors.WaitCursor
                 Else
                     ' Panning works in raw canvas pixels, so the untransformed position replaces
-                    ' the transformed one.
+                    ' the transformed one. An element from an earlier click without a drag is
+                    ' dropped, so the drag pans instead of moving it.
+                    mCutObject = Nothing
                     mStartPoint = New Point(e.X, e.Y)
                 End If
             End If
@@ -912,6 +926,7 @@ Public Class Diagram_Interface
             Loop
             MsgBox("Error transforming point: " & errStr, MsgBoxStyle.Critical)
         End Try
+        Xcopy.Dispose()
 
         Return ptNew
 

@@ -108,11 +108,17 @@ Public Class InterfaceJobTests
     <Fact>
     Public Sub ShowInterfacesDrawsTheChildrenTheirInterfacesAndTheItemsOutside()
         Dim f As MainForm = Nothing
-        Project(True, f)
+        Dim sys = Project(True, f)
         Try
+            Dim cn = Main.frmProjectSelect.projectName.cnString
+            sys.Add("1.23", TestApp.AddItems(cn, "System", "1.23")("1.23"))   ' a top item outside 1, joined to 1.2.1 by interface 4
+            Dim ifc = TestApp.AddItems(cn, "Interface", "4")
+            For Each n In {"1.2.1", "1.23"}
+                Call New Entity(New Dictionary(Of String, Object) From {{"ID", sys(n)}, {"entityType", "System"}}, cn).CreateLink("Interface", ifc("4"))
+            Next
             Dim d = Open(f)
-            Assert.Equal({"1.1 AntiqueWhite", "1.2 AntiqueWhite", "1.3 AntiqueWhite", "2 White", "3 White",
-                          "Item 1: 1.1-1.2", "Item 2: 1.2-2", "Item 3: 1.2-3"}, Drawn(d))
+            Assert.Equal({"1.1 AntiqueWhite", "1.2 AntiqueWhite", "1.23 White", "1.3 AntiqueWhite", "2 White", "3 White",
+                          "Item 1: 1.1-1.2", "Item 2: 1.2-2", "Item 3: 1.2-3", "Item 4: 1.2-1.23"}, Drawn(d))
             Assert.True(Pic(d).connections.Single(Function(c) c.con.name = "Item 1").con.isInterface)
             Assert.Equal(1, Locks())
             Assert.Equal({"The diagram is currently locked for editing by another user: " & Environment.UserName}, TreeMenu(f.showConnectionsDiagram))
@@ -178,6 +184,14 @@ Public Class InterfaceJobTests
             Mouse(d.picCanvas, "OnMouseUp", b.X1 + 60, b.Y1 + 200)
             Dim moved = New Point(b.X1, b.Y1)
             Assert.Equal(New Point(210, 150), moved)
+            Dim c = Box(d, sys("1.2"))
+            Dim at = New Point(c.X1, c.Y1)
+            Mouse(d.picCanvas, "OnMouseDown", c.X1 + 40, c.Y1 + 40)   ' a click without a drag
+            Mouse(d.picCanvas, "OnMouseUp", c.X1 + 40, c.Y1 + 40)
+            Mouse(d.picCanvas, "OnMouseDown", 700, 500)               ' then a drag on empty canvas pans
+            Mouse(d.picCanvas, "OnMouseMove", 650, 450)
+            Mouse(d.picCanvas, "OnMouseUp", 650, 450)
+            Assert.Equal(at, New Point(c.X1, c.Y1))
             d.SaveTheDiagramNowToolStripMenuItem.PerformClick()
             Assert.True(Stored(sys("1")))
             d.RefreshDiagramToolStripMenuItem.PerformClick()
@@ -231,6 +245,10 @@ Public Class InterfaceJobTests
             Mouse(d.picCanvas, "OnMouseDown", b.X1 + 40, b.Y1 + 40)
             Mouse(d.picCanvas, "OnMouseMove", b.X1 + 60, b.Y1 + 200)
             Mouse(d.picCanvas, "OnMouseUp", b.X1 + 60, b.Y1 + 200)
+            Dim a = Box(d, sys("1.1"))
+            Dim size = New Size(a.rectangleWidth, a.rectangleHeight)
+            Mouse(d.picCanvas, "OnMouseDown", a.X1 + 40, a.Y1 + 40)   ' 1.1 stays selected
+            Mouse(d.picCanvas, "OnMouseUp", a.X1 + 40, a.Y1 + 40)
             Clipboard.Clear()
             d.CopyToolStripMenuItem.PerformClick()
             Assert.True(Clipboard.ContainsImage())
@@ -239,6 +257,11 @@ Public Class InterfaceJobTests
             Using img = Image.FromFile(export)
                 Assert.True(img.Width > 400)
             End Using
+            Assert.Equal(size, New Size(a.rectangleWidth, a.rectangleHeight))
+            Mouse(d.picCanvas, "OnMouseDown", a.X1 + 40, a.Y1 + 40)   ' 1.1 dropped on the origin
+            Mouse(d.picCanvas, "OnMouseMove", 10, 10)
+            Mouse(d.picCanvas, "OnMouseUp", 10, 10)
+            Dim corner = New Point(a.X1, a.Y1)
 
             Assert.Empty(Dialogs.Answering(DialogResult.OK, Sub() d.Close()))
             d.Dispose()
@@ -248,7 +271,8 @@ Public Class InterfaceJobTests
                 Assert.True(img.Width > 400)
             End Using
             d = Open(f)
-            Assert.Equal(New Point(210, 150), New Point(Box(d, sys("1.3")).X1, Box(d, sys("1.3")).Y1))
+            Assert.Equal(New Point(210 - corner.X, 150 - corner.Y), New Point(Box(d, sys("1.3")).X1, Box(d, sys("1.3")).Y1))
+            Assert.Equal(size, New Size(Box(d, sys("1.1")).rectangleWidth, Box(d, sys("1.1")).rectangleHeight))
             Assert.Equal({"Diagram has been unlocked."}, TreeMenu(f.unlockInterface))
             Assert.Equal(0, Locks())
             Assert.Empty(TreeMenu(f.showConnectionsDiagram))
