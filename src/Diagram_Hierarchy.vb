@@ -177,16 +177,24 @@ Public Class Diagram_Hierarchy
             If SaveImageFileDialog.ShowDialog = Windows.Forms.DialogResult.OK Then
                 Dim ea As New MouseEventArgs(MouseButtons.Middle, Nothing, Nothing, Nothing, 120)
                 Dim eb As New MouseEventArgs(MouseButtons.Middle, Nothing, Nothing, Nothing, -120)
+                Dim steps As Integer = 0
                 ' Four steps of 1.25 enlarge the export to about 2.44 times the current zoom. The
-                ' four steps of 0.8 below return to the starting zoom only when none of these
-                ' zoom-in steps was refused by the limit in picCanvas_MouseWheel.
+                ' steps of 0.8 below undo those that picCanvas_MouseWheel took (one refused at its
+                ' limit is not counted), also when the save fails, so the starting zoom returns.
                 For i = 0 To 3
+                    Dim zoom As Single = X.Elements(0)
                     picCanvas_MouseWheel(sender, ea)
+                    If X.Elements(0) <> zoom Then steps += 1
                 Next
-                GetControlImage(picCanvas).Save(SaveImageFileDialog.FileName, Imaging.ImageFormat.Jpeg)
-                For i = 0 To 3
-                    picCanvas_MouseWheel(sender, eb)
-                Next
+                Try
+                    Using bm As Bitmap = GetControlImage(picCanvas)
+                        bm.Save(SaveImageFileDialog.FileName, Imaging.ImageFormat.Jpeg)
+                    End Using
+                Finally
+                    For i = 1 To steps
+                        picCanvas_MouseWheel(sender, eb)
+                    Next
+                End Try
             End If
         Catch ex As Exception
             Dim msg As String = Nothing
@@ -316,6 +324,7 @@ Public Class Diagram_Hierarchy
             Loop
             MsgBox("Error tranforming point: " & msg, MsgBoxStyle.Critical)
         End Try
+        newX.Dispose()
 
     End Function
 
@@ -355,9 +364,12 @@ Public Class Diagram_Hierarchy
     End Sub
 
     Private Sub HierarchyForm_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
-        Dim currParam As OCDb.BO.Entity = Main.frm.GetCurrentObject(parentNode)
-        mPicture.SelectObjectAt(0, 0)
+        Dim currParam As OCDb.BO.Entity
         Try
+            ' A failed lookup (the item has left the tree) or a picture that failed to build also
+            ' ends in the hint below.
+            currParam = Main.frm.GetCurrentObject(parentNode)
+            mPicture.SelectObjectAt(0, 0)
             ResizeCanvas()
             ' The form is hidden first, so the four zoom steps below are not seen before the save.
             Me.Visible = False
@@ -370,7 +382,9 @@ Public Class Diagram_Hierarchy
             ' The file name joins the preferred diagram folder, the entity's table name, the
             ' picture type, "Fig" and the entity's Number property. Any failure shows the
             ' preferences hint, and the form still closes.
-            GetControlImage(picCanvas).Save(Path.Combine(Main.frm.prefs.diagramPath, currParam.tablename & mPicture.pictureType & "Fig" & currParam.properties("Number") & ".jpg"), System.Drawing.Imaging.ImageFormat.Jpeg)
+            Using bm As Bitmap = GetControlImage(picCanvas)
+                bm.Save(Path.Combine(Main.frm.prefs.diagramPath, currParam.tablename & mPicture.pictureType & "Fig" & currParam.properties("Number") & ".jpg"), System.Drawing.Imaging.ImageFormat.Jpeg)
+            End Using
         Catch ex As Exception
             MessageBox.Show("Error saving diagram images." & vbCrLf &
                         "Check in 'Edit | Preferences' that you are saving the diagrams to a writeable directory.", "Save Error", MessageBoxButtons.OK, MessageBoxIcon.Error)

@@ -223,12 +223,17 @@ Imports OCDb.BO
 
     Private Sub ShiftChildren(ByRef levels As OR_H, ByVal startLevel As Integer, ByVal parentID As String, ByVal shift As Integer)
         Dim curElem As EntityItem
+        Dim belowShifted As Boolean = False
         Try
             curElem = levels.br(startLevel).Head.NextItem
             Do While CType(curElem.Value, PicEntity_H).parentID <> parentID : curElem = curElem.NextItem : Loop
             Do While curElem IsNot Nothing
                 curElem.Value.X1 += shift
-                If CType(curElem.Value, PicEntity_H).hasChildren Then ShiftChildren(levels, startLevel + 1, CType(curElem.Value, PicEntity_H).nodeTag, shift)
+                ' The first call shifts all the rest of the level below, so it is made once.
+                If CType(curElem.Value, PicEntity_H).hasChildren And Not belowShifted Then
+                    ShiftChildren(levels, startLevel + 1, CType(curElem.Value, PicEntity_H).nodeTag, shift)
+                    belowShifted = True
+                End If
                 curElem = curElem.NextItem
             Loop
         Catch ex As Exception
