@@ -261,6 +261,7 @@ End Class
     End Sub
 
     Sub New(_id As Int32, ByRef _endpoint1 As PicEntity, _endpoint2 As PicEntity)
+        ID = _id
         endpoint1 = _endpoint1
         endpoint2 = _endpoint2
     End Sub
@@ -540,14 +541,14 @@ End Class
                     g.RotateTransform(CSng(-(180 + angle)))
                 End If
                 g.TranslateTransform(-center.X, -center.Y)
-
-                myPen.Dispose()
-                interfacePen.Dispose()
-                thisFont.Dispose()
             End If
 
         Catch ex As Exception
             Throw New Exception("Error drawing PicConnection: " & ex.Message)
+        Finally
+            myPen.Dispose()
+            interfacePen.Dispose()
+            thisFont.Dispose()
         End Try
     End Sub
 
