@@ -1,5 +1,4 @@
 Imports System.IO
-Imports System.Reflection
 Imports System.Windows.Forms
 Imports OCDb.App
 
@@ -82,7 +81,7 @@ Public Class HelpExitJobTests
             .polling = True
             .pollingInterval = 2
         End With
-        Dim safe = GetType(MainForm).GetField("safeToCloseMainForm", BindingFlags.NonPublic Or BindingFlags.Instance)
+        Dim safe = PreferencesJobTests.SafeToClose
         Dim frm = TestApp.ShowMainForm()
         Try
             frm.treeCapability.SelectedNode = frm.treeCapability.Nodes(0).Nodes(0).Nodes(0)

@@ -35,14 +35,16 @@ Public Class PreferencesJobTests
         Return cn
     End Function
 
+    ''' <summary>MainForm's safeToCloseMainForm: False while a poll runs.</summary>
+    Friend Shared ReadOnly SafeToClose As Reflection.FieldInfo = GetType(MainForm).GetField("safeToCloseMainForm", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+
     Friend Shared Sub CloseForm(ByVal frm As MainForm)
         ' As closing asks: a poll that runs (or starts) now ends without restarting the timer, and is
         ' let end (it works on this thread through Invoke) before the form goes.
-        Dim field = Function(name As String) GetType(MainForm).GetField(name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
-        field("closePollThread").SetValue(frm, True)
+        GetType(MainForm).GetField("closePollThread", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(frm, True)
         If frm.pollThread IsNot Nothing Then frm.pollThread.Dispose()
         Pump(200)
-        Pump(10000, Function() frm.IsDisposed OrElse CBool(field("safeToCloseMainForm").GetValue(frm)))
+        Pump(10000, Function() frm.IsDisposed OrElse CBool(SafeToClose.GetValue(frm)))
         frm.Dispose()
     End Sub
 
@@ -217,35 +219,33 @@ Public Class PreferencesJobTests
         Try
             frm.treeCapability.ExpandAll()
             Dim t = frm.treeCapability
-            Dim safe = GetType(MainForm).GetField("safeToCloseMainForm", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+            ' The timer's thread polls at once; it waits for this thread at its tree change.
+            Dim pollOnTimer = Sub()
+                                  frm.pollThread.Change(0, Threading.Timeout.Infinite)
+                                  Dim watch = Stopwatch.StartNew()
+                                  Do While CBool(SafeToClose.GetValue(frm)) AndAlso watch.ElapsedMilliseconds < 10000
+                                      Threading.Thread.Sleep(10)
+                                  Loop
+                                  Threading.Thread.Sleep(1500)
+                              End Sub
             ' Another client swaps the numbers of 1 and 2 while this user drags 2 below 3, as the
             ' timer's thread polls: the poll must see the tree as the drag left it.
             For Each renumber In {({"1", "2"}), ({"1.1", "2.1"}), ({"1.2", "2.2"}), ({"2", "1"})}
                 Item(cn, ids(renumber(0))).UpdateRecord(New Dictionary(Of String, Object) From {{"Number", renumber(1)}, {"Name", "Item " & renumber(0)}})
             Next
-            frm.pollThread.Change(0, Threading.Timeout.Infinite)
-            Dim watch = Stopwatch.StartNew()
-            Do While CBool(safe.GetValue(frm)) AndAlso watch.ElapsedMilliseconds < 10000
-                Threading.Thread.Sleep(10)
-            Loop
-            Threading.Thread.Sleep(1500)
+            pollOnTimer()
             Dim items = t.Nodes(0).Nodes(0).Nodes
             Assert.Empty(TreeJobTests.Drop(t, items(1), items(2), 0))
-            Assert.Empty(Dialogs.Answering(DialogResult.OK, Sub() Pump(5000, Function() CBool(safe.GetValue(frm)))))
+            Assert.Empty(Dialogs.Answering(DialogResult.OK, Sub() Pump(5000, Function() CBool(SafeToClose.GetValue(frm)))))
             Assert.Equal({"1: Item 2", "2: Item 1", "  2.1: Item 1.1", "  2.2: Item 1.2", "3: Item 3"}, Tree(frm))
 
             ' Refresh Tree while a poll waits to change the tree lets the poll end, then rebuilds.
             Item(cn, ids("3")).UpdateRecord(New Dictionary(Of String, Object) From {{"Number", "3"}, {"Name", "Renamed"}})
-            frm.pollThread.Change(0, Threading.Timeout.Infinite)
-            watch.Restart()
-            Do While CBool(safe.GetValue(frm)) AndAlso watch.ElapsedMilliseconds < 10000
-                Threading.Thread.Sleep(10)
-            Loop
-            Threading.Thread.Sleep(1500)
+            pollOnTimer()
             Dim hung = False
             Dim watchdog As New Threading.Timer(Sub()
                                                     hung = True
-                                                    safe.SetValue(frm, True)
+                                                    SafeToClose.SetValue(frm, True)
                                                 End Sub, Nothing, 10000, Threading.Timeout.Infinite)
             Assert.Empty(Dialogs.Answering(DialogResult.OK, Sub() TreeJobTests.Click(frm.refreshTreeCapability)))
             watchdog.Dispose()
@@ -274,8 +274,7 @@ Public Class PreferencesJobTests
             Pump(3000, Function() shows("4: Item 4"))
             Assert.True(shows("4: Item 4"))
             ' The run that showed it restarts the timer as it ends: turning polling off waits for that.
-            Dim pollEnded = Function() CBool(GetType(MainForm).GetField("safeToCloseMainForm", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(frm))
-            Pump(3000, pollEnded)
+            Pump(3000, Function() CBool(SafeToClose.GetValue(frm)))
 
             polling(False)
             TestApp.AddItems(cn, "Capability", "5")
