@@ -1,5 +1,5 @@
 Public Class frmBaselineCreateAllocated
-    Private Sub cmbCategory_DropDown(sender As Object, e As EventArgs) Handles cmbParentCategory.DropDown
+    Private Sub cmbParentCategory_DropDown(sender As Object, e As EventArgs) Handles cmbParentCategory.DropDown
         ' The list is bound on the first drop-down only, so later drop-downs reuse the same
         ' category list.
         If cmbParentCategory.DataSource Is Nothing Then
