@@ -30,10 +30,10 @@ Public Class frmBaselineCreate
 	End Sub
 
 	Private Sub txtBaselineName_TextChanged(sender As Object, e As EventArgs) Handles txtBaselineName.TextChanged, cmbCategory.SelectedValueChanged
-		Dim userName As String = txtBaselineName.Text.Replace(" ", "_")
+		Dim typedName As String = txtBaselineName.Text.Replace(" ", "_")
 		' Only spaces are replaced, so a category "Cost" with typed "my data" gives
 		' "Baseline_Cost_my_data".
-		lblBaselineName.Text = "Baseline_" & cmbCategory.SelectedItem & "_" & userName
+		lblBaselineName.Text = "Baseline_" & cmbCategory.SelectedItem & "_" & typedName
 		baselineName = lblBaselineName.Text
 
 	End Sub

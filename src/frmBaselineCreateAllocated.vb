@@ -38,12 +38,12 @@ Public Class frmBaselineCreateAllocated
     Private Sub txtBaselineName_TextChanged(sender As Object, e As EventArgs) Handles txtBaselineName.TextChanged, cmbParentCategory.SelectedValueChanged, cmbChildCategory.SelectedValueChanged
         'replace spaces with underscores
 
-        Dim tempname As String
-        tempname = txtBaselineName.Text.Replace(" ", "_")
+        Dim typedName As String
+        typedName = txtBaselineName.Text.Replace(" ", "_")
 
         ' The name uses the categories selected when the text or a category changes, e.g. parent "A", child "B"
         ' and text "my base" give "Baseline_Allocated_A_B_my_base".
-        lblBaselineName.Text = "Baseline_Allocated_" & cmbParentCategory.SelectedItem & "_" & cmbChildCategory.SelectedItem & "_" & tempname
+        lblBaselineName.Text = "Baseline_Allocated_" & cmbParentCategory.SelectedItem & "_" & cmbChildCategory.SelectedItem & "_" & typedName
         baselineName = lblBaselineName.Text
 
     End Sub
