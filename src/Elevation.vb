@@ -12,8 +12,8 @@ Public Class elevation
         info.UseShellExecute = True
         info.WorkingDirectory = System.Environment.CurrentDirectory()
 
-        Dim strAccessConnPath = Application.ExecutablePath
-        Dim strPath = System.IO.Path.GetDirectoryName(strAccessConnPath)
+        Dim strExePath = Application.ExecutablePath
+        Dim strPath = System.IO.Path.GetDirectoryName(strExePath)
         info.FileName = System.IO.Path.Combine(strPath, app)
 
         info.Verb = "runas"
