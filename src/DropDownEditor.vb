@@ -120,10 +120,9 @@ Public Class DropDownEditor
         Try
             ' Enter adds the item like the button does, and the key is marked handled so the text
             ' box does not receive it.
-            If e.KeyChar = Chr(13) Then
+            If e.KeyChar = ControlChars.Cr Then
                 e.Handled = True
-                Dim a As New EventArgs
-                btnNewItem_Click(sender, a)
+                btnNewItem_Click(sender, New EventArgs)
             Else
                 e.Handled = False
             End If
