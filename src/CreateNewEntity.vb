@@ -5,7 +5,7 @@ Public Class CreateNewEntity
 
     Public Overloads Function ShowDialog(ByRef _properties As Dictionary(Of String, Object)) As DialogResult
 
-        'store the properties ref in a global variable
+        'keep the caller's dictionary in a field for createEntity to fill in
         properties = _properties
 
         ' The caller must supply "Number" and "entityType"; a missing key throws before the dialog
