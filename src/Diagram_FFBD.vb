@@ -29,10 +29,7 @@ Public Class Diagram_FFBD
     ''' element is the scale that the zoom limits test.
     ''' </summary>
     Private X As New System.Drawing.Drawing2D.Matrix
-    Private totalX As New System.Drawing.Drawing2D.Matrix
     Private mPicture As Picture_FFBD
-    Private mNewPicElm As PicElm
-    Private mCutElm As EntityItem
     Private mStartPoint As Point
     Private mCurrentPoint As Point
     Private isMoving As Boolean = False
@@ -75,15 +72,12 @@ Public Class Diagram_FFBD
         End Try
     End Sub
     Private Sub LoadDiagram()
-        Dim oNewEntity As Entity
         Dim ix As Integer = 0
         ' The first-time layout runs along the vertical middle of the canvas.
         Dim iy As Integer = CInt(picCanvas.Height / 2)
         Dim oPicEntity As PicEntity
-        Dim dimArray(5) As Integer
         Try
             Dim parentObj As Entity = Nothing
-            Dim ChildObj As Entity
             Dim parentPicEntity As PicEntity
             Label1.Text = parentNode.Text
             parentObj = frm.GetCurrentObject(parentNode)   'get the selected Entity
@@ -111,7 +105,6 @@ Public Class Diagram_FFBD
 
                 'code to remove items that are in the diagram
                 'but have been deleted from the listview on the form screen
-                Dim delCount As Integer
                 Dim tagFound As Boolean = False
 
                 Dim entityList As List(Of EntityItem) = mPicture.GetEntityList
@@ -360,7 +353,6 @@ Public Class Diagram_FFBD
     End Sub
     Private Sub DiagramFFBD_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         Dim parentObj As Entity = frm.GetCurrentObject(parentNode)
-        Dim SaveImage As System.Drawing.Imaging.ImageFormat
         mPicture.SelectObjectAt(0, 0) 'make sure that the image saved has no elements selected
         Try
             If writePerm Then
@@ -387,10 +379,9 @@ Public Class Diagram_FFBD
         ' and the lock below is released whatever happens to either save.
         Try
             If writePerm Then
-                ' SaveImage is only used to reach the shared Jpeg format. The file name is the
-                ' table name, picture type, "Fig" and the parent number joined together in the
-                ' preferences diagram folder.
-                GetControlImage(Me.picCanvas).Save(IO.Path.Combine(frm.prefs.diagramPath, parentObj.tablename & mPicture.pictureType & "Fig" & parentObj.properties.Item("Number") & ".jpg"), SaveImage.Jpeg)
+                ' The file name is the table name, picture type, "Fig" and the parent number
+                ' joined together in the preferences diagram folder.
+                GetControlImage(Me.picCanvas).Save(IO.Path.Combine(frm.prefs.diagramPath, parentObj.tablename & mPicture.pictureType & "Fig" & parentObj.properties.Item("Number") & ".jpg"), System.Drawing.Imaging.ImageFormat.Jpeg)
             End If
 
         Catch ex As Exception
