@@ -316,7 +316,6 @@ Public Class Branch
         'draw the annotation
         Dim fFamily As FontFamily = New FontFamily("Arial")
         Dim font As Font = New Font(fFamily, 8, FontStyle.Regular)
-        Dim len As SizeF = g.MeasureString(annotation, font)
         Using textBrush As SolidBrush = text_brush
             g.DrawString(annotation, font, textBrush, X1 + 30, Y1 + CInt(square / 2) - 20)
         End Using

@@ -50,8 +50,6 @@ Public Class PicDataItem
     ''' string and returns its "Output" related items.
     ''' </summary>
     Public Function GetOutputFrom() As List(Of String())
-        Dim emptyList As New List(Of Entity)
-        Dim temp As New List(Of Entity)
         Dim tempLoad As New Dictionary(Of String, Object)
         Dim res As New List(Of String())
         Dim schema As New Schema(Main.frmProjectSelect.projectName.cnString)
@@ -70,8 +68,6 @@ Public Class PicDataItem
         Dim rectangle As Rectangle = New Rectangle(X1 + 20, Y1 + 30, Me.rectangleWidth, Me.rectangleHeight)
         Dim fFamily As FontFamily = New FontFamily("Arial")
         Dim font As Font = New Font(fFamily, 5, FontStyle.Regular)
-        Dim edge1 As New Point(rectangle.X, rectangle.Y)
-        Dim edge2 As New Point(rectangle.X, rectangle.Y + Me.rectangleHeight - 10)
         Dim format As New StringFormat()
         format.LineAlignment = StringAlignment.Center
         format.Alignment = StringAlignment.Center

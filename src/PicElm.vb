@@ -107,11 +107,11 @@ Imports System.Drawing
 
 
             gr.FillRectangle(Brushes.White,
-                    CInt(x - half_wid), CInt(y - half_hgt),
-                    CInt(rect_wid), CInt(rect_hgt))
+                    x - half_wid, y - half_hgt,
+                    rect_wid, rect_hgt)
             gr.DrawRectangle(Pens.Black,
-                    CInt(x - half_wid), CInt(y - half_hgt),
-                    CInt(rect_wid), CInt(rect_hgt))
+                    x - half_wid, y - half_hgt,
+                    rect_wid, rect_hgt)
         Catch exc As Exception
             Throw New Exception("Error drawing GrabHandles: " & exc.Message)
         End Try

@@ -200,8 +200,6 @@ Imports OCDb.BO
         Dim aStyle As FontStyle = FontStyle.Regular
         Dim anEmSize As Single = 6
         Dim aFont As New Font(aFamily, anEmSize, aStyle)
-        Dim pointA As New Point(rectangle.X, rectangle.Y)
-        Dim pointB As New Point(rectangle.X, rectangle.Y + rectangleHeight - 10)
 
         Dim format As StringFormat = New StringFormat
         format.LineAlignment = StringAlignment.Center
@@ -319,8 +317,6 @@ Public Class PicEntity_H
         Dim aStyle As FontStyle = FontStyle.Regular
         Dim anEmSize As Single = 6
         Dim aFont As New Font(aFamily, anEmSize, aStyle)
-        Dim pointA As New Point(rectangle.X, rectangle.Y)
-        Dim pointB As New Point(rectangle.X, rectangle.Y + rectangleHeight - 10)
 
         Dim format As StringFormat = New StringFormat
         format.LineAlignment = StringAlignment.Center

@@ -208,7 +208,7 @@ Imports OCDb.BO
 
             Dim Temp As Picture_Base = CType(formatter.Deserialize(tmp_stream), Picture_Base)
             tmp_stream.Close()
-            Return CType(Temp, Picture_Base)
+            Return Temp
 
         Catch ex As Exception
             Throw ex

@@ -206,7 +206,6 @@ Public Class Picture_FFBD
                 End While
                 ' if the entity being cut is an OR - remove the ORbranch in the parent and adjust the other branches
                 If target.Value.picElmType = "OR" Then
-                    Dim numOfBranches As Integer = DirectCast(target.Value, ORConstruct).br.Length
                     ' retraction is done automatically by the Cut in Branch.Delete. If everything else is an OR too
                     ' then all of the other branches should be pushed up to this point
                     ' Adjust the other branches so that they are all level
@@ -233,7 +232,6 @@ Public Class Picture_FFBD
                 AdjustORLengths(GetOR(elements, br.branchID))
                 ' if the entity being inserted is an OR - add the ORbranch and adjust the other branches
                 If item.Value.picElmType = "OR" Then
-                    Dim numOfBranches As Integer = DirectCast(item.Value, ORConstruct).br.Length
                     ' stretch the branches so that they are all level
                     If OriginalBranchHeight < br.GetBranchHeight Then
                         brORelm = GetOR(elements, br.branchID)
@@ -790,7 +788,6 @@ Public Class Picture_FFBD
 
     Public Sub ShiftY(dy As Integer)
 
-        Dim ent As EntityItem = elements.Head
         Try
             Shift(-dy, elements)
         Catch ex As Exception
