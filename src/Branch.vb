@@ -145,7 +145,7 @@ Public Class Branch
             While phead.Value IsNot index.Value
                 phead = phead.NextItem
             End While
-            Dim ent As Integer = phead.Value.width
+            Dim removedWidth As Integer = phead.Value.width
             If mHead.Value Is mTail.Value Then
                 mHead = Nothing
                 mTail = Nothing
@@ -182,9 +182,9 @@ Public Class Branch
                     If phead.Value.picElmType = "OR" Then
                         ' OR constructs move through ShiftLeft so that their sub-branches move
                         ' with them.
-                        CType(phead.Value, ORConstruct).ShiftLeft(ent)
+                        CType(phead.Value, ORConstruct).ShiftLeft(removedWidth)
                     Else
-                        phead.Value.X1 -= ent
+                        phead.Value.X1 -= removedWidth
                     End If
                     phead = phead.NextItem
                 End While
@@ -270,14 +270,14 @@ Public Class Branch
     ''' pixels in. Nested OR constructs are placed recursively. Each sub-branch must have a Head.
     ''' </summary>
     Private Sub InsertOR(ByVal item As EntityItem, ByVal yShift As Integer)
-        Dim drag As ORConstruct = CType(item.Value, ORConstruct)
+        Dim orElm As ORConstruct = CType(item.Value, ORConstruct)
         Try
             Dim i As Integer
             Dim pIndex As EntityItem
-            For i = 0 To drag.br.Length - 1
-                drag.br(i).X1 = item.Value.X1
-                drag.br(i).Y1 += yShift
-                pIndex = drag.br(i).Head
+            For i = 0 To orElm.br.Length - 1
+                orElm.br(i).X1 = item.Value.X1
+                orElm.br(i).Y1 += yShift
+                pIndex = orElm.br(i).Head
                 pIndex.Value.X1 = item.Value.X1 + 40
                 pIndex.Value.Y1 += yShift
                 If pIndex.Value.picElmType = "OR" Then
@@ -408,10 +408,10 @@ Public Class Branch
             While Not pHead Is Nothing
                 pHead.Value.Y1 += pixels
                 If pHead.Value.picElmType = "OR" Then
-                    Dim drag As ORConstruct = CType(pHead.Value, ORConstruct)
+                    Dim orElm As ORConstruct = CType(pHead.Value, ORConstruct)
                     Dim i As Integer
-                    For i = 0 To drag.br.Length - 1
-                        drag.br(i).Shift(pixels)
+                    For i = 0 To orElm.br.Length - 1
+                        orElm.br(i).Shift(pixels)
                     Next
                 End If
                 pHead = pHead.NextItem
@@ -423,21 +423,21 @@ Public Class Branch
     ''' <summary>
     ''' Every node gets Y1 = newPt, and each OR sub-branch keeps its offset from this branch. Branch
     ''' at 100, sub-branch at 160 and newPt 200 give nShift -60, which moves the sub-branch to 260.
-    ''' op1 is read before Y1 changes.
+    ''' oldY is read before Y1 changes.
     ''' </summary>
     Public Sub ShiftTo(ByVal newPt As Integer)
         Dim pHead As EntityItem = Head
         Try
             Dim nShift As Integer = 0
-            Dim op1 As Integer = Y1
+            Dim oldY As Integer = Y1
             Y1 = newPt
             While Not pHead Is Nothing
                 If pHead.Value.picElmType = "OR" Then
-                    Dim drag As ORConstruct = CType(pHead.Value, ORConstruct)
+                    Dim orElm As ORConstruct = CType(pHead.Value, ORConstruct)
                     Dim i As Integer
-                    For i = 0 To drag.br.Length - 1
-                        nShift = op1 - drag.br(i).Y1
-                        drag.br(i).ShiftTo(newPt - nShift)
+                    For i = 0 To orElm.br.Length - 1
+                        nShift = oldY - orElm.br(i).Y1
+                        orElm.br(i).ShiftTo(newPt - nShift)
                     Next
                 End If
                 pHead.Value.Y1 = newPt
@@ -461,10 +461,10 @@ Public Class Branch
         Try
             While Not pHead Is Nothing
                 If pHead.Value.picElmType = "OR" Then
-                    Dim drag As ORConstruct = CType(pHead.Value, ORConstruct)
+                    Dim orElm As ORConstruct = CType(pHead.Value, ORConstruct)
                     Dim i As Integer
-                    For i = 0 To drag.br.Length - 1
-                        topPoint = Math.Min(topPoint, drag.br(i).GetTopPoint(topPoint))
+                    For i = 0 To orElm.br.Length - 1
+                        topPoint = Math.Min(topPoint, orElm.br(i).GetTopPoint(topPoint))
                     Next
                 ElseIf pHead.Value.picElmType <> "Line" Then
                     topPoint = Math.Min(topPoint, pHead.Value.Y1)
@@ -488,10 +488,10 @@ Public Class Branch
         Try
             While Not pHead Is Nothing
                 If pHead.Value.picElmType = "OR" Then
-                    Dim drag As ORConstruct = CType(pHead.Value, ORConstruct)
+                    Dim orElm As ORConstruct = CType(pHead.Value, ORConstruct)
                     Dim i As Integer
-                    For i = 0 To drag.br.Length - 1
-                        topPt = Math.Min(topPt, drag.br(i).GetTopBranch)
+                    For i = 0 To orElm.br.Length - 1
+                        topPt = Math.Min(topPt, orElm.br(i).GetTopBranch)
                     Next
                 End If
                 pHead = pHead.NextItem
@@ -502,21 +502,20 @@ Public Class Branch
         End Try
     End Function
     Public Function GetBottomBranch() As Integer
-        ' topPt holds the largest Y1 here, that is, the lowest branch.
-        Dim topPt As Integer = Y1
+        Dim bottomPt As Integer = Y1
         Dim pHead As EntityItem = Head
         Try
             While Not pHead Is Nothing
                 If pHead.Value.picElmType = "OR" Then
-                    Dim drag As ORConstruct = CType(pHead.Value, ORConstruct)
+                    Dim orElm As ORConstruct = CType(pHead.Value, ORConstruct)
                     Dim i As Integer
-                    For i = 0 To drag.br.Length - 1
-                        topPt = Math.Max(topPt, drag.br(i).GetBottomBranch)
+                    For i = 0 To orElm.br.Length - 1
+                        bottomPt = Math.Max(bottomPt, orElm.br(i).GetBottomBranch)
                     Next
                 End If
                 pHead = pHead.NextItem
             End While
-            Return topPt
+            Return bottomPt
         Catch ex As Exception
             Throw New Exception("Error getting bottom branch: " & ex.Message)
         End Try
@@ -526,10 +525,10 @@ Public Class Branch
         Try
             While Not pHead Is Nothing
                 If pHead.Value.picElmType = "OR" Then
-                    Dim drag As ORConstruct = CType(pHead.Value, ORConstruct)
+                    Dim orElm As ORConstruct = CType(pHead.Value, ORConstruct)
                     Dim i As Integer
-                    For i = 0 To drag.br.Length - 1
-                        bottomPoint = Math.Max(bottomPoint, drag.br(i).GetBottomPoint(bottomPoint))
+                    For i = 0 To orElm.br.Length - 1
+                        bottomPoint = Math.Max(bottomPoint, orElm.br(i).GetBottomPoint(bottomPoint))
                     Next
                 ElseIf pHead.Value.picElmType <> "Line" Then
                     bottomPoint = Math.Max(bottomPoint, pHead.Value.Y1)

@@ -21,7 +21,7 @@ Imports System.Math
         br(1).branchID = ID
     End Sub
 
-    Private Function GetBranchHeight(ByRef br As Branch) As Integer
+    Private Function GetBranchTop(ByRef br As Branch) As Integer
         Dim topPoint As Integer
         ' Starting value for Min. An empty branch returns 10000 unchanged.
         topPoint = 10000
@@ -74,7 +74,7 @@ Imports System.Math
         Try
             ' Both vertical sides of the loop run from the circles up to the topmost element of
             ' br(1). The joining line is drawn at that height.
-            topHeight = GetBranchHeight(br(1))
+            topHeight = GetBranchTop(br(1))
 
             thisRect = New Rectangle(New Point(X1 + 10, Y1 + Convert.ToInt32(square / 2) - Convert.ToInt32(radius)), New Size(Convert.ToInt32(radius * 2), Convert.ToInt32(radius * 2)))
 

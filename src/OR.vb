@@ -175,13 +175,12 @@ Imports System.Drawing
 
     End Sub
     ''' <summary>
-    ''' Moves every item of the branch by dy, freeMovement items included. The parameter br
-    ''' hides the field br here. Only items typed "OR" recurse, so an OR_H has just its own Y1
-    ''' moved.
+    ''' Moves every item of the branch by dy, freeMovement items included. Only items typed "OR"
+    ''' recurse, so an OR_H has just its own Y1 moved.
     ''' </summary>
-    Sub ShiftY(ByVal dy As Integer, ByRef br As Branch)
+    Sub ShiftY(ByVal dy As Integer, ByRef branch As Branch)
         ' shift the y values of the whole branch
-        Dim item As EntityItem = br.Head
+        Dim item As EntityItem = branch.Head
         Try
             Do While Not item Is Nothing
                 item.Value.Y1 += dy
@@ -259,16 +258,16 @@ Imports System.Drawing
     Public Overrides Sub Draw(ByVal g As Graphics)
         Dim pen As New Pen(ForeColor, LineWidth)
         Dim font_family As New FontFamily("Arial")
-        Dim font_stlye As System.Drawing.FontStyle = FontStyle.Regular
+        Dim font_style As System.Drawing.FontStyle = FontStyle.Regular
         Dim font_size As Single = 7
-        Dim myFont As New Font(font_family, font_size, font_stlye)
+        Dim myFont As New Font(font_family, font_size, font_style)
         Dim string_format As New StringFormat
         string_format.LineAlignment = StringAlignment.Center
         string_format.Alignment = StringAlignment.Center
         ' Relies on br being ordered top to bottom. The vertical bars run from the circle's
         ' edges to the first and last branch centres.
         Dim topPoint As Integer = br(0).Y1 + square / 2
-        Dim bottonPoint As Integer = br(br.Length - 1).Y1 + square / 2
+        Dim bottomPoint As Integer = br(br.Length - 1).Y1 + square / 2
         Dim x As Integer
         'branch vertical line
         Dim gr_elm_rect As New Rectangle(X1 + 10, Y1 + square / 2 - radius, 2 * radius, 2 * radius)
@@ -284,7 +283,7 @@ Imports System.Drawing
             ' Centre of the left circle. For X1 = 0 that is 20, and the connectors run to 40.
             x = X1 + 10 + radius
             g.DrawLine(pen, x, Y1 + square / 2 - radius, x, topPoint)
-            g.DrawLine(pen, x, Y1 + square / 2 + radius, x, bottonPoint)
+            g.DrawLine(pen, x, Y1 + square / 2 + radius, x, bottomPoint)
             'send to the first element
             g.DrawLine(pen, X1, Y1 + square / 2, X1 + 10, Y1 + square / 2)
 
@@ -316,7 +315,7 @@ Imports System.Drawing
             'do the right hand side
             x = X1 + width - 20
             g.DrawLine(pen, x, Y1 + square / 2 - radius, x, topPoint)
-            g.DrawLine(pen, x, Y1 + square / 2 + radius, x, bottonPoint)
+            g.DrawLine(pen, x, Y1 + square / 2 + radius, x, bottomPoint)
             'send to the first element
             g.DrawLine(pen, x + radius, CInt(Y1 + square / 2), x + radius + 10, CInt(Y1 + square / 2))
 
