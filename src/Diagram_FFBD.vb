@@ -78,7 +78,7 @@ Public Class Diagram_FFBD
         Dim oPicEntity As PicEntity
         Try
             Dim parentObj As Entity = Nothing
-            Dim parentPicEntity As PicEntity
+            Dim childPicEntity As PicEntity
             Label1.Text = parentNode.Text
             parentObj = frm.GetCurrentObject(parentNode)   'get the selected Entity
             ' With a saved diagram, the stored layout is loaded and then reconciled with the
@@ -88,13 +88,13 @@ Public Class Diagram_FFBD
                 Dim NewName() As String
 
                 For Each tn As TreeNode In children
-                    parentPicEntity = mPicture.GetEntity(tn.Tag)
-                    If Not parentPicEntity Is Nothing Then
+                    childPicEntity = mPicture.GetEntity(tn.Tag)
+                    If Not childPicEntity Is Nothing Then
                         ' Tree text is expected as "Number:Name". The saved entity takes both
                         ' parts from the tree so renames and renumbering show in the diagram.
                         NewName = tn.Text.Split(":")
-                        parentPicEntity.name = NewName(1)
-                        parentPicEntity.number = NewName(0)
+                        childPicEntity.name = NewName(1)
+                        childPicEntity.number = NewName(0)
                     Else
                         ' A child that is missing from the saved picture is added at the origin on
                         ' the first branch.
@@ -480,13 +480,11 @@ Public Class Diagram_FFBD
     End Sub
     Private Sub AddEntityToolstripMenuItem_Click(sender As Object, e As EventArgs) Handles AddEntityToolstripMenuItem.Click
         Dim selected As New List(Of Dictionary(Of String, Object))
-        ' This local frm hides the shared main form, so the main form is reached through Main.frm
-        ' in this method.
-        Dim frm As New ListAllEntities(Main.frm.capability, entityType, selected)
+        Dim listForm As New ListAllEntities(Main.frm.capability, entityType, selected)
         Dim newEntity As PicEntity
         Try
             If writePerm Then
-                If frm.ShowDialog = DialogResult.OK Then
+                If listForm.ShowDialog = DialogResult.OK Then
                     For Each dic As Dictionary(Of String, Object) In selected
                         ' A node and a picture entity are added only when CreateLink reports
                         ' success.
@@ -995,12 +993,10 @@ Public Class Diagram_FFBD
     ''' </summary>
     Private Sub OutlineDataRect(ByVal curX As Integer, ByVal curY As Integer, ByVal width As Integer, ByVal height As Integer)
         Try
-            Dim pts2() As Point = New Point() {New Point(width, height)}
-            Dim pts1() As Point = New Point() {New Point(curX, curY)}
-            rect(0) = pts1(0).X
-            rect(1) = pts1(0).Y
-            rect(2) = pts2(0).X
-            rect(3) = pts2(0).Y
+            rect(0) = curX
+            rect(1) = curY
+            rect(2) = width
+            rect(3) = height
             picCanvas.Invalidate()
         Catch E As Exception
             Throw E
@@ -1082,8 +1078,6 @@ Public Class Diagram_FFBD
             ElseIf e.Button = Windows.Forms.MouseButtons.Left Then
                 If isMoving Then
                     mCurrentPoint = TransformPoint(e.X, e.Y)
-                    Dim idx As Integer = mCutObject.Value.rectangleWidth / 2
-                    Dim idy As Integer = mCutObject.Value.rectangleHeight / 2
                     ' Data items and free-moving elements are dropped centred on the cursor, using
                     ' half their square.
                     If (mCutObject.Value.picElmType = "DataItem") Or (mCutObject.Value.freeMovement) Then

@@ -601,7 +601,7 @@ Public Class Picture_FFBD
         Dim myMatrix As New System.Drawing.Drawing2D.Matrix, cP As New Point(0, 0)
         Dim arrowPath As New Drawing2D.GraphicsPath
         Dim triangle() As Point = New Point(4) {}
-        Dim count As Integer
+        Dim tipDistance As Integer
 
         Try
 
@@ -610,9 +610,9 @@ Public Class Picture_FFBD
             ' GraphicsPath arrowPath = the picture of the arrow
 
             If arrowType = "Input" Then
-                count = 51
+                tipDistance = 51
             ElseIf arrowType = "Output" Then
-                count = 37
+                tipDistance = 37
             End If
 
             ' Find length of line linking nodes
@@ -621,8 +621,8 @@ Public Class Picture_FFBD
             length = CDec(((dX ^ 2) + (dY ^ 2)) ^ 0.5)
 
             ' Find the point of collision with objects' perimeter - cP
-            cP.X = CInt(Pnt1.X - (count * dX) / length)
-            cP.Y = CInt(Pnt1.Y - (count * dY) / length)
+            cP.X = CInt(Pnt1.X - (tipDistance * dX) / length)
+            cP.Y = CInt(Pnt1.Y - (tipDistance * dY) / length)
 
             ' Find angle to rotate arrow - angle
             cX = dX / length
@@ -645,8 +645,8 @@ Public Class Picture_FFBD
             If trigger And arrowType = "Input" Then
                 Dim cP2 As New Point(0, 0)
                 Dim arrowPath2 As New Drawing2D.GraphicsPath
-                cP2.X = CInt(Pnt1.X - ((count + 5) * dX) / length)
-                cP2.Y = CInt(Pnt1.Y - ((count + 5) * dY) / length)
+                cP2.X = CInt(Pnt1.X - ((tipDistance + 5) * dX) / length)
+                cP2.Y = CInt(Pnt1.Y - ((tipDistance + 5) * dY) / length)
                 triangle(0) = New Point(cP2.X, cP2.Y)
                 triangle(1) = New Point(cP2.X - 3, cP2.Y + 5)
                 triangle(2) = New Point(cP2.X, cP2.Y + 3)
