@@ -176,7 +176,7 @@ Public Class Diagram_FFBD
     ''' among the children. It then drops external entities that no data item refers to.
     ''' </summary>
     Private Sub AddCrossLayerLinks()
-        Dim carsReadWriteLink As Boolean
+        Dim readWriteLink As Boolean
         Dim ChildObj As Entity
         Dim Inputs As New List(Of String())
         Dim Outputs As New List(Of String())
@@ -219,9 +219,9 @@ Public Class Diagram_FFBD
                             End If
                             For Each tn1 As TreeNode In children
                                 Dim SiblingObj As Entity = frm.GetCurrentObject(tn1)
-                                If SiblingObj.IsOutputFromChild(entObj.properties.Item("ID"), carsReadWriteLink) Then
+                                If SiblingObj.IsOutputFromChild(entObj.properties.Item("ID"), readWriteLink) Then
                                     ItemValue.outputFrom.Add(mPicture.GetEntity(tn1.Tag))
-                                    carsReadWriteLink = False
+                                    readWriteLink = False
                                     foundItem = True
                                     Exit For
                                 End If
@@ -1067,8 +1067,8 @@ Public Class Diagram_FFBD
                     If Not mPicture.SelectedElement Is Nothing Then
                         If mPicture.SelectedElement.Value.picElmType <> "DataItem" Then
                             mCurrentPoint = TransformPoint(e.X, e.Y)
-                            Dim si As Integer = mCurrentPoint.X - mStartPoint.X
-                            mPicture.DragRight(mPicture.SelectedElement, si)
+                            Dim dragWidth As Integer = mCurrentPoint.X - mStartPoint.X
+                            mPicture.DragRight(mPicture.SelectedElement, dragWidth)
                             mPicture.SelectedElement.Value.IsSelected = False
                             ContextMenuStrip1.Hide()
                         End If

@@ -122,8 +122,8 @@ Imports OCDb.BO
         Dim y As Integer = Y1 + square + 20
 
         Try
-            For Each inputData In relatedItems
-                picDataItem = New PicDataItem(ID, x, y, dataEntity, inputData(1) & ": " & inputData(2), inputData(0), inputData(3))
+            For Each relatedItem In relatedItems
+                picDataItem = New PicDataItem(ID, x, y, dataEntity, relatedItem(1) & ": " & relatedItem(2), relatedItem(0), relatedItem(3))
                 dataItem = New DataItem(picDataItem)
                 ' An IO value other than "Input" or "Output" still adds the item to dataList,
                 ' but links it to neither side.
