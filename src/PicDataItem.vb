@@ -71,9 +71,6 @@ Public Class PicDataItem
         Dim format As New StringFormat()
         format.LineAlignment = StringAlignment.Center
         format.Alignment = StringAlignment.Center
-        Dim format1 As New StringFormat()
-        format1.LineAlignment = StringAlignment.Near
-        format1.LineAlignment = StringAlignment.Near
         ' Each read of fill_brush or text_brush makes a new brush, so one of each is taken here
         ' and disposed with the rest.
         Dim fillBrush As SolidBrush = fill_brush, textBrush As SolidBrush = text_brush
@@ -104,7 +101,6 @@ Public Class PicDataItem
             p.Dispose()
             fFamily.Dispose()
             format.Dispose()
-            format1.Dispose()
             fillBrush.Dispose()
             textBrush.Dispose()
         End Try

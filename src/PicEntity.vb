@@ -204,10 +204,6 @@ Imports OCDb.BO
         Dim format As StringFormat = New StringFormat
         format.LineAlignment = StringAlignment.Center
         format.Alignment = StringAlignment.Center
-
-        Dim formatString As StringFormat = New StringFormat
-        formatString.LineAlignment = StringAlignment.Near
-        formatString.LineAlignment = StringAlignment.Near
         ' Each read of fill_brush or text_brush makes a new brush, so one of each is taken here
         ' and disposed with the rest.
         Dim fillBrush As SolidBrush = fill_brush, textBrush As SolidBrush = text_brush
@@ -262,7 +258,6 @@ Imports OCDb.BO
             line_pen.Dispose()
             aFamily.Dispose()
             format.Dispose()
-            formatString.Dispose()
             fillBrush.Dispose()
             textBrush.Dispose()
         End Try
@@ -321,10 +316,6 @@ Public Class PicEntity_H
         Dim format As StringFormat = New StringFormat
         format.LineAlignment = StringAlignment.Center
         format.Alignment = StringAlignment.Center
-
-        Dim formatString As StringFormat = New StringFormat
-        formatString.LineAlignment = StringAlignment.Near
-        formatString.LineAlignment = StringAlignment.Near
         ' Each read of fill_brush or text_brush makes a new brush, so one of each is taken here
         ' and disposed with the rest.
         Dim fillBrush As SolidBrush = fill_brush, textBrush As SolidBrush = text_brush
@@ -370,7 +361,6 @@ Public Class PicEntity_H
             line_pen.Dispose()
             aFamily.Dispose()
             format.Dispose()
-            formatString.Dispose()
             fillBrush.Dispose()
             textBrush.Dispose()
         End Try
