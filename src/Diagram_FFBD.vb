@@ -29,10 +29,7 @@ Public Class Diagram_FFBD
     ''' element is the scale that the zoom limits test.
     ''' </summary>
     Private X As New System.Drawing.Drawing2D.Matrix
-    Private totalX As New System.Drawing.Drawing2D.Matrix
     Private mPicture As Picture_FFBD
-    Private mNewPicElm As PicElm
-    Private mCutElm As EntityItem
     Private mStartPoint As Point
     Private mCurrentPoint As Point
     Private isMoving As Boolean = False
@@ -75,16 +72,13 @@ Public Class Diagram_FFBD
         End Try
     End Sub
     Private Sub LoadDiagram()
-        Dim oNewEntity As Entity
         Dim ix As Integer = 0
         ' The first-time layout runs along the vertical middle of the canvas.
         Dim iy As Integer = CInt(picCanvas.Height / 2)
         Dim oPicEntity As PicEntity
-        Dim dimArray(5) As Integer
         Try
             Dim parentObj As Entity = Nothing
-            Dim ChildObj As Entity
-            Dim parentPicEntity As PicEntity
+            Dim childPicEntity As PicEntity
             Label1.Text = parentNode.Text
             parentObj = frm.GetCurrentObject(parentNode)   'get the selected Entity
             ' With a saved diagram, the stored layout is loaded and then reconciled with the
@@ -94,13 +88,13 @@ Public Class Diagram_FFBD
                 Dim NewName() As String
 
                 For Each tn As TreeNode In children
-                    parentPicEntity = mPicture.GetEntity(tn.Tag)
-                    If Not parentPicEntity Is Nothing Then
+                    childPicEntity = mPicture.GetEntity(tn.Tag)
+                    If Not childPicEntity Is Nothing Then
                         ' Tree text is expected as "Number:Name". The saved entity takes both
                         ' parts from the tree so renames and renumbering show in the diagram.
                         NewName = tn.Text.Split(":")
-                        parentPicEntity.name = NewName(1)
-                        parentPicEntity.number = NewName(0)
+                        childPicEntity.name = NewName(1)
+                        childPicEntity.number = NewName(0)
                     Else
                         ' A child that is missing from the saved picture is added at the origin on
                         ' the first branch.
@@ -111,7 +105,6 @@ Public Class Diagram_FFBD
 
                 'code to remove items that are in the diagram
                 'but have been deleted from the listview on the form screen
-                Dim delCount As Integer
                 Dim tagFound As Boolean = False
 
                 Dim entityList As List(Of EntityItem) = mPicture.GetEntityList
@@ -183,7 +176,7 @@ Public Class Diagram_FFBD
     ''' among the children. It then drops external entities that no data item refers to.
     ''' </summary>
     Private Sub AddCrossLayerLinks()
-        Dim carsReadWriteLink As Boolean
+        Dim readWriteLink As Boolean
         Dim ChildObj As Entity
         Dim Inputs As New List(Of String())
         Dim Outputs As New List(Of String())
@@ -226,9 +219,9 @@ Public Class Diagram_FFBD
                             End If
                             For Each tn1 As TreeNode In children
                                 Dim SiblingObj As Entity = frm.GetCurrentObject(tn1)
-                                If SiblingObj.IsOutputFromChild(entObj.properties.Item("ID"), carsReadWriteLink) Then
+                                If SiblingObj.IsOutputFromChild(entObj.properties.Item("ID"), readWriteLink) Then
                                     ItemValue.outputFrom.Add(mPicture.GetEntity(tn1.Tag))
-                                    carsReadWriteLink = False
+                                    readWriteLink = False
                                     foundItem = True
                                     Exit For
                                 End If
@@ -360,7 +353,6 @@ Public Class Diagram_FFBD
     End Sub
     Private Sub DiagramFFBD_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         Dim parentObj As Entity = frm.GetCurrentObject(parentNode)
-        Dim SaveImage As System.Drawing.Imaging.ImageFormat
         mPicture.SelectObjectAt(0, 0) 'make sure that the image saved has no elements selected
         Try
             If writePerm Then
@@ -387,10 +379,9 @@ Public Class Diagram_FFBD
         ' and the lock below is released whatever happens to either save.
         Try
             If writePerm Then
-                ' SaveImage is only used to reach the shared Jpeg format. The file name is the
-                ' table name, picture type, "Fig" and the parent number joined together in the
-                ' preferences diagram folder.
-                GetControlImage(Me.picCanvas).Save(IO.Path.Combine(frm.prefs.diagramPath, parentObj.tablename & mPicture.pictureType & "Fig" & parentObj.properties.Item("Number") & ".jpg"), SaveImage.Jpeg)
+                ' The file name is the table name, picture type, "Fig" and the parent number
+                ' joined together in the preferences diagram folder.
+                GetControlImage(Me.picCanvas).Save(IO.Path.Combine(frm.prefs.diagramPath, parentObj.tablename & mPicture.pictureType & "Fig" & parentObj.properties.Item("Number") & ".jpg"), System.Drawing.Imaging.ImageFormat.Jpeg)
             End If
 
         Catch ex As Exception
@@ -489,13 +480,11 @@ Public Class Diagram_FFBD
     End Sub
     Private Sub AddEntityToolstripMenuItem_Click(sender As Object, e As EventArgs) Handles AddEntityToolstripMenuItem.Click
         Dim selected As New List(Of Dictionary(Of String, Object))
-        ' This local frm hides the shared main form, so the main form is reached through Main.frm
-        ' in this method.
-        Dim frm As New ListAllEntities(Main.frm.capability, entityType, selected)
+        Dim listForm As New ListAllEntities(Main.frm.capability, entityType, selected)
         Dim newEntity As PicEntity
         Try
             If writePerm Then
-                If frm.ShowDialog = DialogResult.OK Then
+                If listForm.ShowDialog = DialogResult.OK Then
                     For Each dic As Dictionary(Of String, Object) In selected
                         ' A node and a picture entity are added only when CreateLink reports
                         ' success.
@@ -1004,12 +993,10 @@ Public Class Diagram_FFBD
     ''' </summary>
     Private Sub OutlineDataRect(ByVal curX As Integer, ByVal curY As Integer, ByVal width As Integer, ByVal height As Integer)
         Try
-            Dim pts2() As Point = New Point() {New Point(width, height)}
-            Dim pts1() As Point = New Point() {New Point(curX, curY)}
-            rect(0) = pts1(0).X
-            rect(1) = pts1(0).Y
-            rect(2) = pts2(0).X
-            rect(3) = pts2(0).Y
+            rect(0) = curX
+            rect(1) = curY
+            rect(2) = width
+            rect(3) = height
             picCanvas.Invalidate()
         Catch E As Exception
             Throw E
@@ -1080,8 +1067,8 @@ Public Class Diagram_FFBD
                     If Not mPicture.SelectedElement Is Nothing Then
                         If mPicture.SelectedElement.Value.picElmType <> "DataItem" Then
                             mCurrentPoint = TransformPoint(e.X, e.Y)
-                            Dim si As Integer = mCurrentPoint.X - mStartPoint.X
-                            mPicture.DragRight(mPicture.SelectedElement, si)
+                            Dim dragWidth As Integer = mCurrentPoint.X - mStartPoint.X
+                            mPicture.DragRight(mPicture.SelectedElement, dragWidth)
                             mPicture.SelectedElement.Value.IsSelected = False
                             ContextMenuStrip1.Hide()
                         End If
@@ -1091,8 +1078,6 @@ Public Class Diagram_FFBD
             ElseIf e.Button = Windows.Forms.MouseButtons.Left Then
                 If isMoving Then
                     mCurrentPoint = TransformPoint(e.X, e.Y)
-                    Dim idx As Integer = mCutObject.Value.rectangleWidth / 2
-                    Dim idy As Integer = mCutObject.Value.rectangleHeight / 2
                     ' Data items and free-moving elements are dropped centred on the cursor, using
                     ' half their square.
                     If (mCutObject.Value.picElmType = "DataItem") Or (mCutObject.Value.freeMovement) Then

@@ -122,8 +122,8 @@ Imports OCDb.BO
         Dim y As Integer = Y1 + square + 20
 
         Try
-            For Each inputData In relatedItems
-                picDataItem = New PicDataItem(ID, x, y, dataEntity, inputData(1) & ": " & inputData(2), inputData(0), inputData(3))
+            For Each relatedItem In relatedItems
+                picDataItem = New PicDataItem(ID, x, y, dataEntity, relatedItem(1) & ": " & relatedItem(2), relatedItem(0), relatedItem(3))
                 dataItem = New DataItem(picDataItem)
                 ' An IO value other than "Input" or "Output" still adds the item to dataList,
                 ' but links it to neither side.
@@ -200,16 +200,10 @@ Imports OCDb.BO
         Dim aStyle As FontStyle = FontStyle.Regular
         Dim anEmSize As Single = 6
         Dim aFont As New Font(aFamily, anEmSize, aStyle)
-        Dim pointA As New Point(rectangle.X, rectangle.Y)
-        Dim pointB As New Point(rectangle.X, rectangle.Y + rectangleHeight - 10)
 
         Dim format As StringFormat = New StringFormat
         format.LineAlignment = StringAlignment.Center
         format.Alignment = StringAlignment.Center
-
-        Dim formatString As StringFormat = New StringFormat
-        formatString.LineAlignment = StringAlignment.Near
-        formatString.LineAlignment = StringAlignment.Near
         ' Each read of fill_brush or text_brush makes a new brush, so one of each is taken here
         ' and disposed with the rest.
         Dim fillBrush As SolidBrush = fill_brush, textBrush As SolidBrush = text_brush
@@ -264,7 +258,6 @@ Imports OCDb.BO
             line_pen.Dispose()
             aFamily.Dispose()
             format.Dispose()
-            formatString.Dispose()
             fillBrush.Dispose()
             textBrush.Dispose()
         End Try
@@ -319,16 +312,10 @@ Public Class PicEntity_H
         Dim aStyle As FontStyle = FontStyle.Regular
         Dim anEmSize As Single = 6
         Dim aFont As New Font(aFamily, anEmSize, aStyle)
-        Dim pointA As New Point(rectangle.X, rectangle.Y)
-        Dim pointB As New Point(rectangle.X, rectangle.Y + rectangleHeight - 10)
 
         Dim format As StringFormat = New StringFormat
         format.LineAlignment = StringAlignment.Center
         format.Alignment = StringAlignment.Center
-
-        Dim formatString As StringFormat = New StringFormat
-        formatString.LineAlignment = StringAlignment.Near
-        formatString.LineAlignment = StringAlignment.Near
         ' Each read of fill_brush or text_brush makes a new brush, so one of each is taken here
         ' and disposed with the rest.
         Dim fillBrush As SolidBrush = fill_brush, textBrush As SolidBrush = text_brush
@@ -374,7 +361,6 @@ Public Class PicEntity_H
             line_pen.Dispose()
             aFamily.Dispose()
             format.Dispose()
-            formatString.Dispose()
             fillBrush.Dispose()
             textBrush.Dispose()
         End Try
