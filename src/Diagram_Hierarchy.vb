@@ -1,5 +1,4 @@
 Imports System.IO
-Imports System.Math
 Imports System.Drawing.Drawing2D
 Public Class Diagram_Hierarchy
     Friend _children As TreeNodeCollection
@@ -11,9 +10,6 @@ Public Class Diagram_Hierarchy
     ''' </summary>
     Friend X As New Drawing2D.Matrix()
     Private _levels As Integer
-    Private _showLevels As Integer
-    Private diagramWidth = 1200
-    Private diagramHeight = 800
 
     Public Property parentNode() As TreeNode
         Get
@@ -118,11 +114,6 @@ Public Class Diagram_Hierarchy
         ' Purpose:  Create a new parameter object that contains a diagram of a parameter
 
         '********************************************************************************************************
-        Dim reloadParams As Boolean = False
-        Dim minWidth As Integer
-        Dim maxWidth As Integer
-        Dim minHeight As Integer
-        Dim maxHeight As Integer
         Try
             Label1.Text = parentNode.Text
             'If the parameter has children, then create the hierarchy

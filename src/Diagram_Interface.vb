@@ -1,7 +1,6 @@
 Imports System.Drawing.Drawing2D
 Imports System.ComponentModel
 Imports OCDb.BO
-Imports OCDb.BO.Utils
 
 
 Public Class Diagram_Interface
@@ -54,17 +53,11 @@ Public Class Diagram_Interface
     Private _writePerm As Boolean
     Private _DiagramLock As DiagramLock
     Private X As New Matrix
-    Private totalX As New Matrix
     Private mPicture As Picture_Interface
-    Private mNewPicElm As PicElm
-    Private mCutElm As EntityItem
-    Private localX As Integer
-    Private localY As Integer
     Private mStartPoint As Point
     Private mCurrentPoint As Point
     Dim isMoving As Boolean = False
     Private mCutObject As EntityItem
-    Private mPasteObject As EntityItem
     Private rect(4) As Integer
 
     Public Sub New(ByRef parentNode As TreeNode, ByRef childrenNodes As TreeNodeCollection, ByVal entityType As String, ByVal diagramType As String, ByVal writePerms As Boolean, ByVal diagramLock As DiagramLock)
@@ -107,9 +100,6 @@ Public Class Diagram_Interface
         ' All new boxes are placed on a row halfway down the canvas.
         Dim yCoord As Integer = picCanvas.Height / 2
         Dim newEntity As PicEntity
-        Dim arrValue(5) As Integer
-        Dim strMessage As String
-        Dim SchemaData As New Schema(Main.frmProjectSelect.projectName.cnString)
         Dim parent As Entity
         Dim ifaceEntity As Entity
         Dim drawForConnectedTo As Entity
@@ -575,7 +565,6 @@ Public Class Diagram_Interface
 
         Dim entityReference As New Dictionary(Of String, Object)
         Dim addNE As New CreateNewEntity
-        Dim newStr As String
         Dim strNumbers() As String
         Dim curItem As PicEntity
         Dim parentNo As String

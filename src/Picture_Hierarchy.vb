@@ -35,8 +35,6 @@ Imports OCDb.BO
     Public Overrides Sub Draw(ByVal g As System.Drawing.Graphics, ByVal X As System.Drawing.Drawing2D.Matrix)
         Dim curElm As EntityItem = elements.Head
 
-        Dim thickness As Decimal = elements.Head.Value.square
-
         Try
             '' set the smoothing mode
             g.SmoothingMode = Drawing2D.SmoothingMode.HighQuality
@@ -187,7 +185,6 @@ Imports OCDb.BO
 
     Private Function FindStartNum(ByRef childBranch As Branch, ByVal parentID As String)
         Dim startnum As Integer = -1
-        Dim cnt As Integer = 0
         Dim curElm As EntityItem = childBranch.Head
         Try
             Do While curElm IsNot Nothing
@@ -196,7 +193,6 @@ Imports OCDb.BO
                         startnum = curElm.Value.X1
                         If startnum <> -1 Then Exit Do
                     End If
-                    cnt += 1
                 End If
                 curElm = curElm.NextItem
             Loop

@@ -114,7 +114,6 @@ Imports System.Runtime.Serialization.Formatters.Binary
 
     Public Overrides Sub Cut(ByRef target As EntityItem)
         Dim mBranch As Branch = FindBranch(target.Value, elements)
-        Dim mEntityItem As EntityItem = Nothing
         Dim mConvert As Boolean = False
 
         Try
