@@ -183,8 +183,6 @@ Public Class Diagram_Interface
             ' ****and get a reference to their children which comprise them
             ' ****If we find a reference, we add the entities unique to Interfaces
             For Each itm As Entity In drawingEntities
-                ' GetPassThroughObjects returns Object. AddRange accepts it through late binding,
-                ' so the returned value must stay a List(Of Entity).
                 drawingConnectedTo.AddRange(GetPassThroughObjects(itm, itm.properties("Number"), drawingConnectedTo))
             Next
 
@@ -194,16 +192,16 @@ Public Class Diagram_Interface
                 For Each drawForConnectedTo In drawingEntities
                     If CType(itm.Value, PicEntity).nodeTag = drawForConnectedTo.properties("ID") Then
                         elementExists = True
-                        CType(itm.Value, PicEntity).name = CType(drawForConnectedTo.properties("Name"), String)
-                        CType(itm.Value, PicEntity).number = CType(drawForConnectedTo.properties("Number"), String)
+                        itm.Value.name = CType(drawForConnectedTo.properties("Name"), String)
+                        itm.Value.number = CType(drawForConnectedTo.properties("Number"), String)
                         Exit For
                     End If
                 Next
                 For Each drawForConnectedTo In drawingConnectedTo
                     If CType(itm.Value, PicEntity).nodeTag = drawForConnectedTo.properties("ID") Then
                         elementExists = True
-                        CType(itm.Value, PicEntity).name = CType(drawForConnectedTo.properties("Name"), String)
-                        CType(itm.Value, PicEntity).number = CType(drawForConnectedTo.properties("Number"), String)
+                        itm.Value.name = CType(drawForConnectedTo.properties("Name"), String)
+                        itm.Value.number = CType(drawForConnectedTo.properties("Number"), String)
                         Exit For
                     End If
                 Next
@@ -358,7 +356,7 @@ Public Class Diagram_Interface
     ''' with the descendant that reaches them. Entities already in refLst or in this call's list are
     ''' skipped.
     ''' </summary>
-    Private Function GetPassThroughObjects(ByVal ent As Entity, ByVal startNum As String, ByVal refLst As List(Of Entity)) As Object
+    Private Function GetPassThroughObjects(ByVal ent As Entity, ByVal startNum As String, ByVal refLst As List(Of Entity)) As List(Of Entity)
 
         Dim c_children As List(Of Entity)
         Dim addList As New List(Of Entity)
@@ -775,18 +773,12 @@ Public Class Diagram_Interface
 
     Private Sub OutlineDataRect(ByVal curX As Integer, ByVal curY As Integer, ByVal width As Integer, ByVal height As Integer)
 
-        Dim wd(0) As Point
-        Dim curr(0) As Point
-
         Try
-            wd(0) = New Point(width, height)
-            curr(0) = New Point(curX, curY)
+            rect(0) = curX
+            rect(1) = curY
 
-            rect(0) = curr(0).X
-            rect(1) = curr(0).Y
-
-            rect(2) = wd(0).X
-            rect(3) = wd(0).Y
+            rect(2) = width
+            rect(3) = height
 
             picCanvas.Invalidate()
 
@@ -941,8 +933,8 @@ Public Class Diagram_Interface
                     ' Each step is 5% of the current size. For example, a width of 200 grows by 10
                     ' to 210. A square of 100 grows by 5, and X1 and Y1 move back by CInt(2.5) = 2
                     ' so the box stays roughly centred.
-                    eWidth = CInt(CType(mPicture.SelectedElement.Value, PicEntity).rectangleWidth * scaleOut)
-                    eHeight = CInt(CType(mPicture.SelectedElement.Value, PicEntity).rectangleHeight * scaleOut)
+                    eWidth = CInt(mPicture.SelectedElement.Value.rectangleWidth * scaleOut)
+                    eHeight = CInt(mPicture.SelectedElement.Value.rectangleHeight * scaleOut)
                     eSquare = CInt(mPicture.SelectedElement.Value.square * scaleOut)
 
                     If e.Delta < 0 Then
@@ -951,11 +943,11 @@ Public Class Diagram_Interface
                         eSquare = -eSquare
                     End If
 
-                    CType(mPicture.SelectedElement.Value, PicEntity).rectangleWidth += eWidth
-                    CType(mPicture.SelectedElement.Value, PicEntity).rectangleHeight += eHeight
+                    mPicture.SelectedElement.Value.rectangleWidth += eWidth
+                    mPicture.SelectedElement.Value.rectangleHeight += eHeight
                     mPicture.SelectedElement.Value.square += eSquare
-                    CType(mPicture.SelectedElement.Value, PicEntity).X1 -= CInt(eSquare / 2)
-                    CType(mPicture.SelectedElement.Value, PicEntity).Y1 -= CInt(eSquare / 2)
+                    mPicture.SelectedElement.Value.X1 -= CInt(eSquare / 2)
+                    mPicture.SelectedElement.Value.Y1 -= CInt(eSquare / 2)
                 End If
             Else
                 ' X.Elements(0) is the horizontal scale of the view matrix. Between 0.3 and 3.4
