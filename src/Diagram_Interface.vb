@@ -101,7 +101,7 @@ Public Class Diagram_Interface
         Dim yCoord As Integer = picCanvas.Height / 2
         Dim newEntity As PicEntity
         Dim parent As Entity
-        Dim ifaceEntity As Entity
+        Dim childEntity As Entity
         Dim drawForConnectedTo As Entity
         Dim childConnectedTo As List(Of Entity)
         Dim drawingEntities As New List(Of Entity)
@@ -143,14 +143,14 @@ Public Class Diagram_Interface
                 ' because Add throws on a key that already exists.
                 entityReference.Add("ID", child.Tag)
                 entityReference.Add("entityType", entityType)
-                ifaceEntity = New Entity(entityReference, Main.frmProjectSelect.projectName.cnString)
+                childEntity = New Entity(entityReference, Main.frmProjectSelect.projectName.cnString)
 
                 ' ****Load Entity properties from the DB****'
-                ifaceEntity.RefreshProperties()
+                childEntity.RefreshProperties()
 
                 'Add this child entity to list of drawable graphical objects
-                drawingEntities.Add(ifaceEntity)
-                ifaceEntity = Nothing
+                drawingEntities.Add(childEntity)
+                childEntity = Nothing
                 entityReference.Clear()
             Next
 
@@ -162,10 +162,10 @@ Public Class Diagram_Interface
                 ' ****Get the list of objects that drawn connects to****
                 childConnectedTo = drawn.GetChildren("Connected To", False)
 
-                For Each drawingConnectedTo1 As Entity In childConnectedTo
+                For Each connectedInterface As Entity In childConnectedTo
                     ' ****Get the list of objects that these connects to
                     ' ****Assuming that 'Connected To' does NOT need to connect to 'Connects To
-                    childConnector = drawingConnectedTo1.GetChildren("Connects", False)
+                    childConnector = connectedInterface.GetChildren("Connects", False)
 
                     For Each drawingConnects In childConnector
                         If Not drawingEntities.Contains(drawingConnects) Then
@@ -265,8 +265,8 @@ Public Class Diagram_Interface
             Dim sameNum As Boolean = False
             Dim numberCmpr1() As String
             Dim numberCmpr2() As String
-            Dim entity1 As PicEntity
-            Dim entity2 As PicEntity
+            Dim childBox As PicEntity
+            Dim connectedBox As PicEntity
             For Each drawForConnects As Entity In drawingConnectedTo
 
                 numberCmpr1 = Split(CType(drawForConnects.properties("Number"), String), ".")
@@ -304,22 +304,22 @@ Public Class Diagram_Interface
                     ' removed.
                     If sameNum Then
                         ' IDs must be numeric strings for CInt.
-                        entity1 = mPicture.GetEntity(CInt(drawn.properties("ID")))
+                        childBox = mPicture.GetEntity(CInt(drawn.properties("ID")))
 
                         'First change Connector to the parents who would be actually on diagram
                         'otherwise they would remain marked undefined...please see RepairUndefinedRelations 
                         'in the subsequent steps
                         For Each con As PicConnection In mPicture.connections
                             If con.con.endpoint1 IsNot Nothing AndAlso con.con.endpoint1.nodeTag = drawForConnects.properties("ID") Then
-                                con.con.endpoint1 = entity1
+                                con.con.endpoint1 = childBox
                             End If
                             If con.con.endpoint2 IsNot Nothing AndAlso con.con.endpoint2.nodeTag = drawForConnects.properties("ID") Then
-                                con.con.endpoint2 = entity1
+                                con.con.endpoint2 = childBox
                             End If
                         Next
-                        entity2 = mPicture.GetEntity(CInt(drawForConnects.properties("ID")))
-                        If entity2 IsNot Nothing Then
-                            mPicture.Delete(New EntityItem(entity2))
+                        connectedBox = mPicture.GetEntity(CInt(drawForConnects.properties("ID")))
+                        If connectedBox IsNot Nothing Then
+                            mPicture.Delete(New EntityItem(connectedBox))
                         End If
                     End If
                     numberCmpr2 = Nothing
@@ -358,32 +358,32 @@ Public Class Diagram_Interface
     ''' </summary>
     Private Function GetPassThroughObjects(ByVal ent As Entity, ByVal startNum As String, ByVal refLst As List(Of Entity)) As List(Of Entity)
 
-        Dim c_children As List(Of Entity)
+        Dim parts As List(Of Entity)
         Dim addList As New List(Of Entity)
         Dim startChildren As List(Of Entity)
         Dim linksChildren As List(Of Entity)
 
         Try
             'Descend recursively into children
-            c_children = ent.GetChildren("Comprises", False)
-            If c_children.Count > 0 Then
-                For Each itm As Entity In c_children
+            parts = ent.GetChildren("Comprises", False)
+            If parts.Count > 0 Then
+                For Each itm As Entity In parts
                     addList.AddRange(GetPassThroughObjects(itm, startNum, refLst))
                 Next
             End If
 
             If Not ent.properties("Number") = startNum Then
                 startChildren = ent.GetChildren("Connected To", False)
-                For Each itm3 As Entity In startChildren
-                    linksChildren = itm3.GetChildren("Connects", False)
-                    For Each itm4 As Entity In linksChildren
+                For Each connectedInterface As Entity In startChildren
+                    linksChildren = connectedInterface.GetChildren("Connects", False)
+                    For Each connectedEntity As Entity In linksChildren
                         ' The prefix test is made on whole segments. With startNum "1.2", the
                         ' targets "1.2.5", "1" and "1.2" are skipped, but "1.23" is not.
-                        If (itm4.properties("Number") & ".").StartsWith(startNum & ".") Or (startNum & ".").StartsWith(itm4.properties("Number") & ".") Then
+                        If (connectedEntity.properties("Number") & ".").StartsWith(startNum & ".") Or (startNum & ".").StartsWith(connectedEntity.properties("Number") & ".") Then
                             'Skip
                         Else
-                            If Not refLst.Contains(itm4) And Not addList.Contains(itm4) Then
-                                addList.Add(itm4)
+                            If Not refLst.Contains(connectedEntity) And Not addList.Contains(connectedEntity) Then
+                                addList.Add(connectedEntity)
                             End If
                             If Not refLst.Contains(ent) And Not addList.Contains(ent) Then
                                 addList.Add(ent)
@@ -562,7 +562,7 @@ Public Class Diagram_Interface
     Private Sub AddNewEntity()
 
         Dim entityReference As New Dictionary(Of String, Object)
-        Dim addNE As New CreateNewEntity
+        Dim createDialog As New CreateNewEntity
         Dim strNumbers() As String
         Dim curItem As PicEntity
         Dim parentNo As String
@@ -577,7 +577,7 @@ Public Class Diagram_Interface
             childNo = mPicture.GetNextNumber()
             entityReference.Add("Number", parentNo & "." & childNo)
             entityReference.Add("entityType", entityType)
-            If addNE.ShowDialog(entityReference) = Windows.Forms.DialogResult.OK Then
+            If createDialog.ShowDialog(entityReference) = Windows.Forms.DialogResult.OK Then
                 ' The database ID exists only after the item is created, so it is added after the
                 ' dialog closes.
                 entityReference.Add("ID", Main.frm.CreateListItemFromDiagram(entityReference, CType(parentNode.Tag, String)))
@@ -920,7 +920,7 @@ Public Class Diagram_Interface
     Private Sub picCanvas_MouseWheel(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Panel1.MouseWheel
 
         Dim scale As Decimal = 0
-        Dim scaleOut As Decimal = 0.05D
+        Dim resizeStep As Decimal = 0.05D
         Dim eWidth As Integer
         Dim eHeight As Integer
         Dim eSquare As Integer
@@ -933,9 +933,9 @@ Public Class Diagram_Interface
                     ' Each step is 5% of the current size. For example, a width of 200 grows by 10
                     ' to 210. A square of 100 grows by 5, and X1 and Y1 move back by CInt(2.5) = 2
                     ' so the box stays roughly centred.
-                    eWidth = CInt(mPicture.SelectedElement.Value.rectangleWidth * scaleOut)
-                    eHeight = CInt(mPicture.SelectedElement.Value.rectangleHeight * scaleOut)
-                    eSquare = CInt(mPicture.SelectedElement.Value.square * scaleOut)
+                    eWidth = CInt(mPicture.SelectedElement.Value.rectangleWidth * resizeStep)
+                    eHeight = CInt(mPicture.SelectedElement.Value.rectangleHeight * resizeStep)
+                    eSquare = CInt(mPicture.SelectedElement.Value.square * resizeStep)
 
                     If e.Delta < 0 Then
                         eWidth = -eWidth
@@ -991,7 +991,7 @@ Public Class Diagram_Interface
     Private Sub ResizeCanvas()
 
         Dim pt(5) As Integer
-        Dim tl1 As PointF()
+        Dim farCorner As PointF()
 
         Try
 
@@ -1006,9 +1006,9 @@ Public Class Diagram_Interface
                 ' The far corner is computed in drawing units and passed through X, so the canvas
                 ' size follows the zoom. For example, a corner at (800, 600) at scale 1.25 gives a
                 ' 1000 x 750 canvas.
-                tl1 = New PointF() {New PointF(CSng(pt(2) + pt(4) - pt(0)), CSng(pt(3) + pt(5) - pt(1)))}
-                X.TransformPoints(tl1)
-                picCanvas.Size = New Size(CInt(tl1(0).X), CInt(tl1(0).Y))
+                farCorner = New PointF() {New PointF(CSng(pt(2) + pt(4) - pt(0)), CSng(pt(3) + pt(5) - pt(1)))}
+                X.TransformPoints(farCorner)
+                picCanvas.Size = New Size(CInt(farCorner(0).X), CInt(farCorner(0).Y))
 
             End If
         Catch ex As Exception
