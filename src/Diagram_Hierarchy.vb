@@ -111,12 +111,12 @@ Public Class Diagram_Hierarchy
     End Sub
     Private Sub LoadDiagram()
         '********************************************************************************************************
-        ' Purpose:  Create a new parameter object that contains a diagram of a parameter
+        ' Purpose:  Build the hierarchy diagram of the item and its descendants
 
         '********************************************************************************************************
         Try
             Label1.Text = parentNode.Text
-            'If the parameter has children, then create the hierarchy
+            'If the item has children, then create the hierarchy
             If children.Count > 0 Then
                 mPicture.AddHierarchy(parentNode, levels)
             End If
@@ -166,15 +166,15 @@ Public Class Diagram_Hierarchy
     Private Sub ExportAsToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles ExportAsToolStripMenuItem.Click
         Try
             If SaveImageFileDialog.ShowDialog = Windows.Forms.DialogResult.OK Then
-                Dim ea As New MouseEventArgs(MouseButtons.Middle, Nothing, Nothing, Nothing, 120)
-                Dim eb As New MouseEventArgs(MouseButtons.Middle, Nothing, Nothing, Nothing, -120)
+                Dim zoomInArgs As New MouseEventArgs(MouseButtons.Middle, Nothing, Nothing, Nothing, 120)
+                Dim zoomOutArgs As New MouseEventArgs(MouseButtons.Middle, Nothing, Nothing, Nothing, -120)
                 Dim steps As Integer = 0
                 ' Four steps of 1.25 enlarge the export to about 2.44 times the current zoom. The
                 ' steps of 0.8 below undo those that picCanvas_MouseWheel took (one refused at its
                 ' limit is not counted), also when the save fails, so the starting zoom returns.
                 For i = 0 To 3
                     Dim zoom As Single = X.Elements(0)
-                    picCanvas_MouseWheel(sender, ea)
+                    picCanvas_MouseWheel(sender, zoomInArgs)
                     If X.Elements(0) <> zoom Then steps += 1
                 Next
                 Try
@@ -183,7 +183,7 @@ Public Class Diagram_Hierarchy
                     End Using
                 Finally
                     For i = 1 To steps
-                        picCanvas_MouseWheel(sender, eb)
+                        picCanvas_MouseWheel(sender, zoomOutArgs)
                     Next
                 End Try
             End If
@@ -355,26 +355,26 @@ Public Class Diagram_Hierarchy
     End Sub
 
     Private Sub HierarchyForm_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
-        Dim currParam As OCDb.BO.Entity
+        Dim item As OCDb.BO.Entity
         Try
             ' A failed lookup (the item has left the tree) or a picture that failed to build also
             ' ends in the hint below.
-            currParam = Main.frm.GetCurrentObject(parentNode)
+            item = Main.frm.GetCurrentObject(parentNode)
             mPicture.SelectObjectAt(0, 0)
             ResizeCanvas()
             ' The form is hidden first, so the four zoom steps below are not seen before the save.
             Me.Visible = False
-            Dim eb As New MouseEventArgs(MouseButtons.Middle, Nothing, Nothing, Nothing, 120)
+            Dim zoomInArgs As New MouseEventArgs(MouseButtons.Middle, Nothing, Nothing, Nothing, 120)
             ' Zooms in four steps, about 2.44 times, before capturing. No zoom-out follows because
             ' the form is closing.
             For i = 0 To 3
-                picCanvas_MouseWheel(sender, eb)
+                picCanvas_MouseWheel(sender, zoomInArgs)
             Next
             ' The file name joins the preferred diagram folder, the entity's table name, the
             ' picture type, "Fig" and the entity's Number property. Any failure shows the
             ' preferences hint, and the form still closes.
             Using bm As Bitmap = GetControlImage(picCanvas)
-                bm.Save(Path.Combine(Main.frm.prefs.diagramPath, currParam.tablename & mPicture.pictureType & "Fig" & currParam.properties("Number") & ".jpg"), System.Drawing.Imaging.ImageFormat.Jpeg)
+                bm.Save(Path.Combine(Main.frm.prefs.diagramPath, item.tablename & mPicture.pictureType & "Fig" & item.properties("Number") & ".jpg"), System.Drawing.Imaging.ImageFormat.Jpeg)
             End Using
         Catch ex As Exception
             MessageBox.Show("Error saving diagram images." & vbCrLf &
@@ -473,9 +473,9 @@ Public Class Diagram_Hierarchy
     End Sub
 
     Private Sub ZoomInToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles ZoomInToolStripMenuItem.Click
-        Dim eb As New MouseEventArgs(MouseButtons.Middle, Nothing, Nothing, Nothing, 120)
+        Dim zoomInArgs As New MouseEventArgs(MouseButtons.Middle, Nothing, Nothing, Nothing, 120)
         Try
-            picCanvas_MouseWheel(sender, eb)
+            picCanvas_MouseWheel(sender, zoomInArgs)
         Catch ex As Exception
             Dim msg As String = Nothing
             Do While Not ex Is Nothing
@@ -487,9 +487,9 @@ Public Class Diagram_Hierarchy
     End Sub
 
     Private Sub ZoomOutToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles ZoomOutToolStripMenuItem.Click
-        Dim eb As New MouseEventArgs(MouseButtons.Middle, Nothing, Nothing, Nothing, -120)
+        Dim zoomOutArgs As New MouseEventArgs(MouseButtons.Middle, Nothing, Nothing, Nothing, -120)
         Try
-            picCanvas_MouseWheel(sender, eb)
+            picCanvas_MouseWheel(sender, zoomOutArgs)
         Catch ex As Exception
             Dim msg As String = Nothing
             Do While Not ex Is Nothing
@@ -506,8 +506,8 @@ Public Class Diagram_Hierarchy
                 Dim zoomInArgs As New MouseEventArgs(MouseButtons.Middle, Nothing, Nothing, Nothing, 120)
                 picCanvas_MouseWheel(sender, zoomInArgs)
             ElseIf e.KeyCode = Keys.A AndAlso e.Control Then
-                Dim ea As New MouseEventArgs(MouseButtons.Middle, Nothing, Nothing, Nothing, -120)
-                picCanvas_MouseWheel(sender, ea)
+                Dim zoomOutArgs As New MouseEventArgs(MouseButtons.Middle, Nothing, Nothing, Nothing, -120)
+                picCanvas_MouseWheel(sender, zoomOutArgs)
             End If
             ' Every key is marked handled, not only the two shortcuts. KeyPreview lets the form
             ' see keys before its controls.

@@ -126,8 +126,8 @@ Imports OCDb.BO
 
     Private Sub LayoutHierarchy(ByRef levels As OR_H)
         Dim lastnum As Integer = 0
-        Dim pos1 As Integer
-        Dim pos2 As Integer
+        Dim firstChildX As Integer
+        Dim lastChildX As Integer
 
         ' Do bottom layer
         Dim curElm As EntityItem = levels.br(levels.br.Length - 1).Head
@@ -152,9 +152,9 @@ Imports OCDb.BO
                         If CType(curElm.Value, PicEntity_H).hasChildren Then
 
                             Dim myID As String = CType(curElm.Value, PicEntity_H).nodeTag
-                            pos1 = FindStartNum(levels.br(lastnum + 1), myID)
-                            pos2 = FindStopNum(levels.br(lastnum + 1), myID)
-                            curElm.Value.X1 = (pos1 + pos2) / 2
+                            firstChildX = FindFirstChildX(levels.br(lastnum + 1), myID)
+                            lastChildX = FindLastChildX(levels.br(lastnum + 1), myID)
+                            curElm.Value.X1 = (firstChildX + lastChildX) / 2
 
                             ' but we must shift everything to the right if the new position overlaps the prior unit
                             If curElm.Value.X1 < curElm.PrevItem.Value.X1 + curElm.PrevItem.Value.width And curElm.Value.X1 <> 0 Then
@@ -183,34 +183,34 @@ Imports OCDb.BO
 
     End Sub
 
-    Private Function FindStartNum(ByRef childBranch As Branch, ByVal parentID As String)
-        Dim startnum As Integer = -1
+    Private Function FindFirstChildX(ByRef childBranch As Branch, ByVal parentID As String)
+        Dim firstX As Integer = -1
         Dim curElm As EntityItem = childBranch.Head
         Try
             Do While curElm IsNot Nothing
                 If curElm.Value.picElmType = "Entity_H" Then
                     If CType(curElm.Value, PicEntity_H).parentID = parentID Then
-                        startnum = curElm.Value.X1
-                        If startnum <> -1 Then Exit Do
+                        firstX = curElm.Value.X1
+                        If firstX <> -1 Then Exit Do
                     End If
                 End If
                 curElm = curElm.NextItem
             Loop
-            Return startnum
+            Return firstX
         Catch ex As Exception
             Throw New Exception("Error finding start number: " & ex.Message)
         End Try
     End Function
 
 
-    Private Function FindStopNum(ByRef childBranch As Branch, ByVal parentID As String)
-        Dim stopnum As Integer = -1
+    Private Function FindLastChildX(ByRef childBranch As Branch, ByVal parentID As String)
+        Dim lastX As Integer = -1
         Dim curElm As EntityItem = childBranch.Head.NextItem
         Try
             Do While curElm IsNot Nothing AndAlso CType(curElm.Value, PicEntity_H).parentID <> parentID : curElm = curElm.NextItem : Loop
             Do While curElm.NextItem IsNot Nothing AndAlso CType(curElm.NextItem.Value, PicEntity_H).parentID = parentID : curElm = curElm.NextItem : Loop
-            stopnum = curElm.Value.X1
-            Return stopnum
+            lastX = curElm.Value.X1
+            Return lastX
         Catch ex As Exception
             Throw New Exception("Error finding stop number: " & ex.Message)
         End Try
