@@ -50,9 +50,9 @@
                 Dim point1, point2 As Point
                 Dim center As PointF
                 Dim angle As Double, radians As Double
-                Dim cosTheta As Integer, sinTheta As Integer
-                Dim cosTheta1 As Integer, sinTheta1 As Integer
-                Const WD2 As Integer = 5
+                Dim shiftX1 As Integer, shiftY1 As Integer
+                Dim shiftX2 As Integer, shiftY2 As Integer
+                Const StaggerStep As Integer = 5
 
                 ' Each line runs between the centres of the two endpoint squares.
                 point1.X = con.endpoint1.X1 + Convert.ToInt32(con.endpoint1.square / 2)
@@ -68,26 +68,26 @@
                 Dim p1 As Point, p2 As Point
                 p1.X = point1.X
                 ' Staggers parallel connections between the same pair of entities. The offset is
-                ' (sequence + sequence Mod 2) * WD2 with a sign of (-1)^sequence, so sequence 0,
+                ' (sequence + sequence Mod 2) * StaggerStep with a sign of (-1)^sequence, so sequence 0,
                 ' 1, 2, 3, 4 gives 0, -10, +10, -20, +20: pairs of lines step outward on alternate
                 ' sides.
-                p1.Y = point1.Y + ((Me.sequence + Me.sequence Mod 2) * WD2) * ((-1) ^ Me.sequence)
+                p1.Y = point1.Y + ((Me.sequence + Me.sequence Mod 2) * StaggerStep) * ((-1) ^ Me.sequence)
                 p2.X = point2.X
-                p2.Y = point2.Y + ((Me.sequence + Me.sequence Mod 2) * WD2) * ((-1) ^ Me.sequence)
+                p2.Y = point2.Y + ((Me.sequence + Me.sequence Mod 2) * StaggerStep) * ((-1) ^ Me.sequence)
                 radians = angle * Math.PI / 180.0
                 ' Rotates the vertical offset (0, dy) by the line's angle so the shift is
                 ' perpendicular to the line. For a vertical line (90 degrees) with dy = -10, the
                 ' result is x + 10, y + 0. The results are stored as Integer, so the shift is
                 ' rounded to whole pixels.
-                cosTheta = (p1.X - point1.X) * Math.Cos(radians) - (p1.Y - point1.Y) * Math.Sin(radians)
-                sinTheta = (p1.X - point1.X) * Math.Sin(radians) + (p1.Y - point1.Y) * Math.Cos(radians)
-                cosTheta1 = (p2.X - point2.X) * Math.Cos(radians) - (p2.Y - point2.Y) * Math.Sin(radians)
-                sinTheta1 = (p2.X - point2.X) * Math.Sin(radians) + (p2.Y - point2.Y) * Math.Cos(radians)
+                shiftX1 = (p1.X - point1.X) * Math.Cos(radians) - (p1.Y - point1.Y) * Math.Sin(radians)
+                shiftY1 = (p1.X - point1.X) * Math.Sin(radians) + (p1.Y - point1.Y) * Math.Cos(radians)
+                shiftX2 = (p2.X - point2.X) * Math.Cos(radians) - (p2.Y - point2.Y) * Math.Sin(radians)
+                shiftY2 = (p2.X - point2.X) * Math.Sin(radians) + (p2.Y - point2.Y) * Math.Cos(radians)
                 'get new coords
-                p1.X = point1.X + cosTheta
-                p1.Y = point1.Y + sinTheta
-                p2.X = point2.X + cosTheta1
-                p2.Y = point2.Y + sinTheta1
+                p1.X = point1.X + shiftX1
+                p1.Y = point1.Y + shiftY1
+                p2.X = point2.X + shiftX2
+                p2.Y = point2.Y + shiftY2
 
                 center = New PointF((p1.X + p2.X) / 2.0F, (p1.Y + p2.Y) / 2.0F)
                 If con.isInterface = True Then
