@@ -114,14 +114,14 @@ Imports System.Runtime.Serialization.Formatters.Binary
 
     Public Overrides Sub Cut(ByRef target As EntityItem)
         Dim mBranch As Branch = FindBranch(target.Value, elements)
-        Dim mConvert As Boolean = False
+        Dim adjust As Boolean = False
 
         Try
 
             'Need to delete local connections to this interface now, since we cannot reach them in the deleted recordsets
             DeleteConnections(target)
 
-            mBranch.Delete(target, mConvert)
+            mBranch.Delete(target, adjust)
 
         Catch ex As Exception
             Throw New Exception("Error cutting object: " & ex.Message)
