@@ -13,7 +13,6 @@ Partial Public Class MainForm
 
                     Dim newNodeType, newNodeParent As String
                     Dim newNodeID As Integer
-                    Dim link As String = ""
                     Dim obj As OCDb.BO.Entity = GetCurrentObject(treeCapability.SelectedNode)
 
                     If Not treeRel.SelectedNode Is Nothing Then

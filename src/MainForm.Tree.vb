@@ -1,11 +1,8 @@
 Imports OCDb.BO
-Imports OCDb.UTIL
 Imports System.Runtime.Serialization.Formatters.Binary
 Imports System.Threading
 Imports System.Xml.Serialization
-Imports OCDb.IMG
 Imports System.ComponentModel
-Imports OCDb.IM
 
 Partial Public Class MainForm
     Inherits System.Windows.Forms.Form
@@ -325,7 +322,6 @@ Partial Public Class MainForm
     End Sub
 
     Public Function BreakUpper(ByVal sInput As String) As String()
-        Dim s As String = ""
         Dim ss(0) As String
         ss(0) = ""
         Dim tt As Integer = 0
@@ -373,9 +369,8 @@ Partial Public Class MainForm
     End Sub
 
     Private Sub refreshTree()
-        Dim i, topNodeCount, topNodecount2 As Integer
+        Dim topNodeCount, topNodecount2 As Integer
         Dim topNode As TreeNode
-        Dim highLineText As String = ""
         Dim loopCount As Integer = 0
         Dim numOfCategories As Integer = schema.categories.Count
 
@@ -416,7 +411,6 @@ Partial Public Class MainForm
                     For topNodecount2 = 0 To capability.Item(topNodeCount).Count - 1
 
                         'Populate the tree by starting with the objects with "Subdivided by" properties
-                        highLineText = capability.Item(topNodeCount).listType
                         ' Only top items start a branch. Every other item is reached through
                         ' AddChildNodes from its top item.
                         If capability.Item(topNodeCount)(topNodecount2).IsTopNode Then
@@ -459,7 +453,6 @@ Partial Public Class MainForm
     Private Sub AddChildNodes(ByRef parentNode As TreeNode, ByRef parentObject As Entity, ByRef capabilityNodes As List(Of Entity))
         Dim childNode As TreeNode
         Dim relatedItems As List(Of String()), item As String()
-        Dim bReturn As Boolean = True
 
         Dim childobject As Entity = Nothing
 

@@ -8,7 +8,6 @@ Partial Public Class MainForm
 
 #Region "User Interface"
     Private Sub treeCapability_AfterSelect(sender As Object, e As TreeViewEventArgs) Handles treeCapability.AfterSelect
-        Dim thisNode As TreeNode
         If e.Node.Parent Is Nothing Then
             Try
                 DisplayCategoryName(treeCapability.SelectedNode.Tag)
@@ -18,10 +17,6 @@ Partial Public Class MainForm
         ElseIf e.Node.Parent.Parent Is Nothing Then
             DisplayCategoryName(treeCapability.SelectedNode.Tag)
         Else
-            thisNode = e.Node
-            Do Until thisNode.Parent.Parent Is Nothing
-                thisNode = thisNode.Parent
-            Loop
             ' Empty text marks a node just inserted and still waiting for its label. It has no ID
             ' yet, so editing starts and the property page is not loaded.
             If treeCapability.SelectedNode.Text = "" Then
@@ -366,7 +361,6 @@ Partial Public Class MainForm
         Dim OK As Integer, OKtoALL As Integer
 
         Dim currentEntity As Entity
-        Dim bIsCloned As Boolean = False
         ' The entity is captured before deleting, because DeleteRecursive removes it from its
         ' capability list and a later lookup would find nothing.
         currentEntity = GetCurrentObject(mySelectedNode)
@@ -423,7 +417,7 @@ Partial Public Class MainForm
     End Sub
 
     Private Sub DeleteRecursive(ByRef n As TreeNode)
-        Dim thisEntity As Entity, thisNode As TreeNode
+        Dim thisNode As TreeNode
         Dim CatIndex As Integer, SubIndex As Object
         Dim entType As String
 

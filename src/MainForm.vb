@@ -48,7 +48,6 @@ Partial Public Class MainForm
     Friend WithEvents unlockInterface As ToolStripMenuItem
     Friend WithEvents dlgDiagramFolder As FolderBrowserDialog
 
-    Dim createForm As CreateNewEntity
     Dim license As String
     ''' <summary>
     ''' This flag, closePollThread and safeToCloseMainForm are the state shared between the poll
