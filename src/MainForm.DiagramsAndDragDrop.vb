@@ -21,8 +21,8 @@ Partial Public Class MainForm
             newLabel = plusPoint & CStr(number)
             For i = 0 To capability.Count - 1
                 If capability(i).listType = entityType Then
-                    For Each p As Object In n.Nodes
-                        For j As Object = 0 To capability(i).Count - 1
+                    For Each p As TreeNode In n.Nodes
+                        For j As Integer = 0 To capability(i).Count - 1
                             If capability(i)(j).properties("ID") = p.Tag Then
                                 capability(i)(j).properties("Number") = newLabel
                                 capability(i)(j).UpdateRecord(capability(i)(j).properties)
@@ -59,7 +59,7 @@ Partial Public Class MainForm
                     Dim capabilityID As Integer = mySelectedNode.Tag
                     Dim cn As String = frmProjectSelect.projectName.cnString
                     Dim diagramLock As New DiagramLock(entityType, CType(root.Tag, String), _
-                    CInt(capabilityID), cn)
+                    capabilityID, cn)
                     ' The lock is set before the form opens and is then handed to the form.
                     If Not diagramLock.Locked Then
                         diagramLock.Locked = True
@@ -141,7 +141,7 @@ Partial Public Class MainForm
                     Dim capabilityID As Integer = mySelectedNode.Tag
                     Dim cn As String = frmProjectSelect.projectName.cnString
                     Dim diagramLock As New DiagramLock(entityType, CType(root.Tag, String), _
-                    CInt(capabilityID), cn)
+                    capabilityID, cn)
                     If Not diagramLock.Locked Then
                         diagramLock.Locked = True
                         Dim interfaceFlowDiagramForm As New Diagram_Interface(mySelectedNode, _
@@ -190,7 +190,7 @@ Partial Public Class MainForm
             Dim senderTreeView As TreeView = sender
             ' Retrieve the client coordinates of the drop location.
             Dim targetPoint As Point = _
-              CType(sender, TreeView).PointToClient(New Point(e.X, e.Y))
+              senderTreeView.PointToClient(New Point(e.X, e.Y))
             ' Retrieve the node at the drop location.
             Dim targetNode As TreeNode = _
               senderTreeView.GetNodeAt(targetPoint)
@@ -385,13 +385,13 @@ Partial Public Class MainForm
     ''' </summary>
     Private Function CreatePageProperties() As Dictionary(Of String, Object)
         Dim entityType As String = _
-        CType(GetCurrentObject(treeCapability.SelectedNode).properties, Dictionary(Of String, Object))("entityType")
+        GetCurrentObject(treeCapability.SelectedNode).properties("entityType")
         Dim properties As Dictionary(Of String, Object) = New Dictionary(Of String, Object)
         properties.Add("entityType", entityType)
 
         For Each ctrl As Control In SplitContainer2.Panel1.Controls
             If ctrl.Name.StartsWith("txt") Then
-                properties.Add(ctrl.Name.ToString.Substring(3), ctrl.Text)
+                properties.Add(ctrl.Name.Substring(3), ctrl.Text)
             ElseIf ctrl.Name.StartsWith("cmb") Then
                 If CType(ctrl, ComboBox).SelectedValue Is Nothing Then
                     ' A combo box with no selection is stored as an empty string, not as Nothing.

@@ -82,7 +82,7 @@ Partial Public Class MainForm
                         If Not capability.Item(iList) Is Nothing Then
                             If (capability.Item(iList).listType = listType) Then
                                 If (capability.Item(iList).Count > 0) Then
-                                    For iChild As Object = 0 To (capability.Item(iList).Count - 1)
+                                    For iChild As Integer = 0 To (capability.Item(iList).Count - 1)
                                         If capability.Item(iList)(iChild).properties("ID") = choiceID Then
                                             txtChoiceDescription.Text = capability.Item(iList)(iChild).properties("Description")
                                             Exit For

@@ -142,7 +142,7 @@ Partial Public Class MainForm
 
                     Else
                         ' TEXT BOXES *************************************************
-                        Dim parts = BreakUpper(key.Substring(0))
+                        Dim parts = BreakUpper(key)
                         labelText = parts(0)
                         For i As Integer = 1 To parts.Length - 1
                             labelText = labelText + " " + parts(i)
@@ -258,7 +258,7 @@ Partial Public Class MainForm
         Try
             ' Enter saves the record. Single-line boxes swallow the key, while multiline boxes
             ' still receive it as a new line.
-            If e.KeyChar = Chr(13) Then
+            If e.KeyChar = ControlChars.Cr Then
                 updateCurrentRecord()
                 e.Handled = True
                 If CType(sender, TextBox).Multiline Then
@@ -499,7 +499,7 @@ Partial Public Class MainForm
         txtRelDescription.Clear()
 
         Try
-            If GetCurrentObject(CType(treeCapability.SelectedNode, TreeNode)) IsNot Nothing Then
+            If GetCurrentObject(treeCapability.SelectedNode) IsNot Nothing Then
                 Dim pType As String = GetCurrentObject(treeCapability.SelectedNode).properties("entityType")
                 Dim i, j, rID As Integer
                 Dim mapNode As String

@@ -117,7 +117,7 @@ Partial Public Class MainForm
 
                 Else
                     e.CancelEdit = True
-                    MessageBox.Show("Invalid tree node label." & Microsoft.VisualBasic.ChrW(13) & "The label cannot be blank", "Node Label Edit")
+                    MessageBox.Show("Invalid tree node label." & ControlChars.Cr & "The label cannot be blank", "Node Label Edit")
                     e.Node.BeginEdit()
                 End If
                 ' Label editing is switched on only for a new node's first edit and is turned off
@@ -252,7 +252,7 @@ Partial Public Class MainForm
                                 treeCapability.SelectedNode.BeginEdit()
                             End If
                         Else
-                            MessageBox.Show("No tree node selected or selected node is a root node." & Microsoft.VisualBasic.ChrW(13) & "Editing of root nodes is not allowed.", "Invalid selection")
+                            MessageBox.Show("No tree node selected or selected node is a root node." & ControlChars.Cr & "Editing of root nodes is not allowed.", "Invalid selection")
                         End If
                     End If
                 Case "deleteNode"
@@ -418,7 +418,7 @@ Partial Public Class MainForm
 
     Private Sub DeleteRecursive(ByRef n As TreeNode)
         Dim thisNode As TreeNode
-        Dim CatIndex As Integer, SubIndex As Object
+        Dim CatIndex, SubIndex As Integer
         Dim entType As String
 
         ' The type is read before anything is removed, because GetCurrentObject walks up from n to
