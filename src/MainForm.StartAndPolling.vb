@@ -55,10 +55,10 @@ Partial Public Class MainForm
         '-check to see if Access and diagram path is set in Preferences - if not, set to same
         If prefs.diagramPath = "" Then
             If frmProjectSelect.projectName.dbType = "Access" Then
-                Dim diagramPath As String = frmProjectSelect.projectName.DBName
+                Dim databaseFile As String = frmProjectSelect.projectName.DBName
                 ' For Access, diagrams default to the folder holding the database file, e.g.
                 ' "C:\Data\org.mdb" gives "C:\Data".
-                prefs.diagramPath = IO.Path.GetDirectoryName(diagramPath)
+                prefs.diagramPath = IO.Path.GetDirectoryName(databaseFile)
             ElseIf frmProjectSelect.projectName.dbType = "SQLServer" Then
                 MsgBox("Please select a folder in which to store your diagrams for this project.", MsgBoxStyle.Information, "Diagram Folder")
                 Dim frmPrefs As New PreferencesForm(prefs)
@@ -195,14 +195,14 @@ Partial Public Class MainForm
                                                     ' placed under "1.2". Numbers without a dot
                                                     ' go straight under the type node.
                                                     Dim arrNumbers() As String = Split(strNumber, ".")
-                                                    Dim reverseNumber As String = ""
+                                                    Dim parentNumber As String = ""
                                                     Dim count2 As Integer
                                                     For count2 = 0 To arrNumbers.Length - 2
-                                                        reverseNumber = reverseNumber & arrNumbers(count2) & "."
+                                                        parentNumber = parentNumber & arrNumbers(count2) & "."
                                                     Next
-                                                    reverseNumber = reverseNumber.Substring(0, reverseNumber.Length - 1)
+                                                    parentNumber = parentNumber.Substring(0, parentNumber.Length - 1)
 
-                                                    AddNewNode(node, reverseNumber, elementNode)
+                                                    AddNewNode(node, parentNumber, elementNode)
                                                 Else
                                                     AddNodes(node, elementNode)
                                                 End If

@@ -32,7 +32,7 @@ Partial Public Class MainForm
     Private Sub UpdateNode(ByVal thisNode As TreeNode, ByVal properties As Dictionary(Of String, Object), ByVal topnode As TreeNode, ByVal parents As List(Of String()))
         Dim strNumDots() As String
         Dim strNum() As String
-        Dim strNewNum As String = ""
+        Dim newParentNumber As String = ""
         Dim parentNode As TreeNode = Nothing
         Dim oldParentNode As TreeNode = Nothing
         Dim found As Boolean = False
@@ -95,10 +95,10 @@ Partial Public Class MainForm
                     If strNum.Count > 1 Then
                         Dim iparentNodeCount As Integer = strNum.Count - 2
                         For i As Integer = 0 To iparentNodeCount
-                            strNewNum &= strNum(i) & "."
+                            newParentNumber &= strNum(i) & "."
                         Next
-                        strNewNum = strNewNum.Substring(0, strNewNum.Length - 1)
-                        parentNode = FindNode(topnode, strNewNum)
+                        newParentNumber = newParentNumber.Substring(0, newParentNumber.Length - 1)
+                        parentNode = FindNode(topnode, newParentNumber)
                     ElseIf strNum.Count = 1 Then
                         parentNode = topnode
                     End If
@@ -236,35 +236,35 @@ Partial Public Class MainForm
 
     End Sub
 
-    Private Sub RemoveNode(ByRef parentNode As TreeNode, ByRef cls As ListEntity)
+    Private Sub RemoveNode(ByRef thisNode As TreeNode, ByRef entities As ListEntity)
         Dim group As New List(Of String())
         Dim iCompPos As Integer = 0
-        Dim bStillComp As Boolean = False
+        Dim keepNode As Boolean = False
 
         If Me.InvokeRequired Then
-            Me.Invoke(New RemoveNodeDelegate(AddressOf RemoveNode), New Object() {parentNode, cls})
+            Me.Invoke(New RemoveNodeDelegate(AddressOf RemoveNode), New Object() {thisNode, entities})
         Else
 
             ' Children are handled first, so a subtree is pruned from the bottom up.
-            For Each node As TreeNode In New ArrayList(parentNode.Nodes)
-                RemoveNode(node, cls)
+            For Each node As TreeNode In New ArrayList(thisNode.Nodes)
+                RemoveNode(node, entities)
             Next
 
-            For i As Integer = 0 To cls.Count - 1
+            For i As Integer = 0 To entities.Count - 1
                 ' A node is kept only if its item is still in the list and either has no parents
                 ' or lists this node's tree parent among them (index 2 of each parent entry).
                 ' Nodes being edited are never removed.
-                If cls.Item(i).properties.Item("ID") = parentNode.Tag Then
-                    bStillComp = True
+                If entities.Item(i).properties.Item("ID") = thisNode.Tag Then
+                    keepNode = True
                     iCompPos = i
 
-                    If bStillComp Then
-                        group = cls.Item(iCompPos).GetParents()
+                    If keepNode Then
+                        group = entities.Item(iCompPos).GetParents()
                         If group.Count > 0 Then
-                            bStillComp = False
+                            keepNode = False
                             For Each gr As String() In group
-                                If gr(2) = parentNode.Parent.Tag Then
-                                    bStillComp = True
+                                If gr(2) = thisNode.Parent.Tag Then
+                                    keepNode = True
                                     Exit For
                                 End If
                             Next
@@ -275,9 +275,9 @@ Partial Public Class MainForm
                 End If
             Next
 
-            If Not bStillComp And Not parentNode.IsEditing Then
-                Dim oldParent As TreeNode = parentNode.Parent
-                oldParent.Nodes.Remove(parentNode)
+            If Not keepNode And Not thisNode.IsEditing Then
+                Dim oldParent As TreeNode = thisNode.Parent
+                oldParent.Nodes.Remove(thisNode)
             End If
         End If
     End Sub
@@ -322,9 +322,9 @@ Partial Public Class MainForm
     End Sub
 
     Public Function BreakUpper(ByVal sInput As String) As String()
-        Dim ss(0) As String
-        ss(0) = ""
-        Dim tt As Integer = 0
+        Dim parts(0) As String
+        parts(0) = ""
+        Dim partIndex As Integer = 0
 
         ' A capital in the first position does not start a new part. Consecutive capitals split
         ' one by one: "ABCThing" gives "A", "B", "C", "Thing". An empty input returns one empty
@@ -332,12 +332,12 @@ Partial Public Class MainForm
         For n = 0 To sInput.Length - 1
             Dim c As String = sInput.Substring(n, 1)
             If "ABCDEFGHIJKLMNOPQRSTUVWXYZ".Contains(c) And n > 0 Then
-                tt += 1
-                ReDim Preserve ss(tt)
+                partIndex += 1
+                ReDim Preserve parts(partIndex)
             End If
-            ss(tt) &= c
+            parts(partIndex) &= c
         Next
-        Return ss
+        Return parts
     End Function
 
     Private Sub CapabilityLoad() 'used at the start of the program when loadingform.vb is called
@@ -450,7 +450,7 @@ Partial Public Class MainForm
         End Try
     End Sub
 
-    Private Sub AddChildNodes(ByRef parentNode As TreeNode, ByRef parentObject As Entity, ByRef capabilityNodes As List(Of Entity))
+    Private Sub AddChildNodes(ByRef parentNode As TreeNode, ByRef parentObject As Entity, ByRef entities As List(Of Entity))
         Dim childNode As TreeNode
         Dim relatedItems As List(Of String()), item As String()
 
@@ -477,9 +477,9 @@ Partial Public Class MainForm
 
                     'find the object that corresponds to this.
                     childobject = Nothing
-                    For i As Integer = 0 To capabilityNodes.Count - 1
-                        If capabilityNodes.Item(i).properties.Item("ID") = item(0) Then
-                            childobject = capabilityNodes.Item(i)
+                    For i As Integer = 0 To entities.Count - 1
+                        If entities.Item(i).properties.Item("ID") = item(0) Then
+                            childobject = entities.Item(i)
                         End If
                     Next
 
@@ -487,7 +487,7 @@ Partial Public Class MainForm
                     ' choice below sees its final child count. The structure below an item must
                     ' have no cycles, because each related item is expanded again here. An item
                     ' missing from the list (added since it was loaded) gets no subtree.
-                    If childobject IsNot Nothing Then AddChildNodes(childNode, childobject, capabilityNodes)
+                    If childobject IsNot Nothing Then AddChildNodes(childNode, childobject, entities)
 
                     'regardless of the sub children count
                     'set the image according to whether the class node has subnode entities.
