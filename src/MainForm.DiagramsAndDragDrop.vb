@@ -16,21 +16,21 @@ Partial Public Class MainForm
         Try
             Dim number As Integer = 1
             Dim plusPoint As String
-            Dim newLabel As String
+            Dim newNumber As String
             If parentNumber = "Null" Then plusPoint = "" Else plusPoint = parentNumber & "."
-            newLabel = plusPoint & CStr(number)
+            newNumber = plusPoint & CStr(number)
             For i = 0 To capability.Count - 1
                 If capability(i).listType = entityType Then
                     For Each p As TreeNode In n.Nodes
                         For j As Integer = 0 To capability(i).Count - 1
                             If capability(i)(j).properties("ID") = p.Tag Then
-                                capability(i)(j).properties("Number") = newLabel
+                                capability(i)(j).properties("Number") = newNumber
                                 capability(i)(j).UpdateRecord(capability(i)(j).properties)
                                 p.Text = capability(i)(j).properties("Number") & ": " _
                                 & capability(i)(j).properties("Name")
-                                RenumberRecursive(p, newLabel, entityType)
+                                RenumberRecursive(p, newNumber, entityType)
                                 number += 1
-                                newLabel = plusPoint & CStr(number)
+                                newNumber = plusPoint & CStr(number)
                                 Exit For
                             End If
                         Next j
@@ -55,16 +55,16 @@ Partial Public Class MainForm
                     Do Until root.Parent.Parent Is Nothing
                         root = root.Parent
                     Loop
-                    Dim entityType As String = "FFBD"
+                    Dim diagramType As String = "FFBD"
                     Dim capabilityID As Integer = mySelectedNode.Tag
                     Dim cn As String = frmProjectSelect.projectName.cnString
-                    Dim diagramLock As New DiagramLock(entityType, CType(root.Tag, String), _
+                    Dim diagramLock As New DiagramLock(diagramType, CType(root.Tag, String), _
                     capabilityID, cn)
                     ' The lock is set before the form opens and is then handed to the form.
                     If Not diagramLock.Locked Then
                         diagramLock.Locked = True
                         Dim flowDiagramForm As New Diagram_FFBD(mySelectedNode, _
-                        mySelectedNode.Nodes, CType(root.Tag, String), entityType, _
+                        mySelectedNode.Nodes, CType(root.Tag, String), diagramType, _
                         writePerm, diagramLock)
                         With flowDiagramForm
                             .WindowState = FormWindowState.Normal
@@ -137,10 +137,10 @@ Partial Public Class MainForm
                     Do Until root.Parent.Parent Is Nothing
                         root = root.Parent
                     Loop
-                    Dim entityType As String = "Interface"
+                    Dim diagramType As String = "Interface"
                     Dim capabilityID As Integer = mySelectedNode.Tag
                     Dim cn As String = frmProjectSelect.projectName.cnString
-                    Dim diagramLock As New DiagramLock(entityType, CType(root.Tag, String), _
+                    Dim diagramLock As New DiagramLock(diagramType, CType(root.Tag, String), _
                     capabilityID, cn)
                     If Not diagramLock.Locked Then
                         diagramLock.Locked = True

@@ -273,25 +273,25 @@ Partial Public Class MainForm
 
     Private Sub search()
         Dim dtList As DataTable, dtSearch As New DataTable
-        Dim temp As New DataTable
+        Dim noResults As New DataTable
 
         Dim aColumnsToInclude As String = "ID, " & "Number, " & "Name, " & "Description "
 
         Try
 
-            temp.Columns.Add(New DataColumn("NoResults"))
+            noResults.Columns.Add(New DataColumn("NoResults"))
 
             Try
 
-                For Each child As String In schema.categories
+                For Each category As String In schema.categories
                     'store query results in dtList 
-                    dtList = thisDb.SearchDb(child, txtSearchTerm.Text, aColumnsToInclude, "Number")
+                    dtList = thisDb.SearchDb(category, txtSearchTerm.Text, aColumnsToInclude, "Number")
 
                     'for each query results, add the Category of item
                     If dtList.Rows.Count > 0 Then
                         dtList.Columns.Add("Category")
                         For i As Integer = 0 To (dtList.Rows.Count - 1)
-                            dtList.Rows(i)("Category") = child
+                            dtList.Rows(i)("Category") = category
                         Next
                         'now merge these query results into dtSearch
                         dtSearch.Merge(dtList)
@@ -333,7 +333,7 @@ Partial Public Class MainForm
 
                 Else
 
-                    dgvSearch.DataSource = temp
+                    dgvSearch.DataSource = noResults
                     dgvSearch.Columns(0).HeaderText = "No Results Found"
                     dgvSearch.Columns.Item(0).AutoSizeMode = DataGridViewAutoSizeColumnMode.Fill
                 End If

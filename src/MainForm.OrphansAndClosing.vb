@@ -44,7 +44,7 @@ Partial Public Class MainForm
     End Sub
 
     Private Sub cmbParent_SelectedValueChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmbParent.SelectedValueChanged
-        Dim checkSource As Dictionary(Of String, String)
+        Dim categoryRelations As Dictionary(Of String, String)
         Dim children1 As List(Of String) = New List(Of String)
         Dim children2 As List(Of String) = New List(Of String)
         Dim children3 As List(Of String) = New List(Of String)
@@ -53,18 +53,18 @@ Partial Public Class MainForm
         Try
             ' Throws if the selected category has no entry in relations, and the message box
             ' reports it. In that case the child lists are left as they were.
-            checkSource = schema.relations.Item(CStr(cmbParent.SelectedValue))
+            categoryRelations = schema.relations.Item(CStr(cmbParent.SelectedValue))
             ' Children 2 to 4 start with a blank entry, so they are optional. Child 1 has no blank
             ' and always gets a real relation.
             children2.Add("")
             children3.Add("")
             children4.Add("")
 
-            For Each thisKey As String In checkSource.Keys
-                children1.Add(checkSource(thisKey))
-                children2.Add(checkSource(thisKey))
-                children3.Add(checkSource(thisKey))
-                children4.Add(checkSource(thisKey))
+            For Each thisKey As String In categoryRelations.Keys
+                children1.Add(categoryRelations(thisKey))
+                children2.Add(categoryRelations(thisKey))
+                children3.Add(categoryRelations(thisKey))
+                children4.Add(categoryRelations(thisKey))
             Next
 
             ' Each combo gets its own list. Binding one list to several combos would make them
@@ -226,7 +226,7 @@ endFunction:
 
     Private Delegate Sub AddNewNodeDelegate(topNode As TreeNode, parentNumber As String, newNode As TreeNode)
     Private Delegate Sub InsertNodeDelegate(ByRef topNode As TreeNode, ByRef newNode As TreeNode, ByVal position As Integer)
-    Private Delegate Sub RemoveNodeDelegate(ByRef parentNode As TreeNode, ByRef cls As ListEntity)
+    Private Delegate Sub RemoveNodeDelegate(ByRef thisNode As TreeNode, ByRef entities As ListEntity)
     Private Delegate Sub UpdateNodeDelegate(ByVal thisNode As TreeNode, ByVal properties As Dictionary(Of String, Object), ByVal topNode As TreeNode, ByVal parents As List(Of String()))
     Private Delegate Sub ChangeNodeIconDelegate(thisNode As TreeNode)
 

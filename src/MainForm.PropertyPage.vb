@@ -20,7 +20,7 @@ Partial Public Class MainForm
     ''' text box. Keys rejected by IsValid get no control.
     ''' </summary>
     Public Sub LoadPropertyControls(ByVal currentObject As BO.Entity)
-        Dim ctlHeight = 10
+        Dim rowGap = 10
         Dim ctlWidth = 200
         Dim ctlPad = 5
         Dim pnlWidth = 500
@@ -81,7 +81,7 @@ Partial Public Class MainForm
                         End If
 
                         ' Combo, check and calc rows each advance 30 + 10 = 40 pixels.
-                        nextTop += cmbHeight + ctlHeight
+                        nextTop += cmbHeight + rowGap
 
                         ' CHECKBOX **************************************
                     ElseIf key.Length >= 3 AndAlso key.Substring(0, 3) = "chk" Then
@@ -112,7 +112,7 @@ Partial Public Class MainForm
                             End If
                         End If
 
-                        nextTop += cmbHeight + ctlHeight
+                        nextTop += cmbHeight + rowGap
 
                         ' CALC BOXES *******************************************
                     ElseIf key.Length >= 4 AndAlso key.Substring(0, 4) = "calc" Then
@@ -137,7 +137,7 @@ Partial Public Class MainForm
 
                         SplitContainer2.Panel1.Controls.Add(calc)
 
-                        nextTop += cmbHeight + ctlHeight
+                        nextTop += cmbHeight + rowGap
 
 
                     Else
@@ -186,7 +186,7 @@ Partial Public Class MainForm
 
                         ' The step depends on the actual height: 150 + 10 for a multiline box, 30
                         ' + 10 otherwise.
-                        nextTop = nextTop + txt.Height + ctlHeight
+                        nextTop = nextTop + txt.Height + rowGap
 
                     End If
 
@@ -502,7 +502,7 @@ Partial Public Class MainForm
             If GetCurrentObject(treeCapability.SelectedNode) IsNot Nothing Then
                 Dim pType As String = GetCurrentObject(treeCapability.SelectedNode).properties("entityType")
                 Dim i, j, rID As Integer
-                Dim mapNode As String
+                Dim childMap As String
                 Dim rType As String
                 Dim currentNode As TreeNode = treeRel.SelectedNode
 
@@ -540,14 +540,14 @@ Partial Public Class MainForm
                 ' receives a relationship Tag.
                 If currentNode.Parent IsNot Nothing Then currentNode = currentNode.Parent
 
-                mapNode = schema.GetChildMap(pType, currentNode.Tag)
+                childMap = schema.GetChildMap(pType, currentNode.Tag)
 
                 ' The root node's text is the child-map name. Only capability lists whose listType
                 ' equals it supply the choices.
-                treeChoice.Nodes.Add(mapNode)
+                treeChoice.Nodes.Add(childMap)
                 For i = 0 To capability.Count - 1
                     If capability.Item(i) IsNot Nothing Then
-                        If capability.Item(i).listType = mapNode Then
+                        If capability.Item(i).listType = childMap Then
                             For j = 0 To capability.Item(i).Count - 1
                                 treeChoice.Nodes(0).Nodes.Add(New TreeNode)
                                 treeChoice.Nodes(0).LastNode.Text = capability.Item(i)(j).properties("Number") & _

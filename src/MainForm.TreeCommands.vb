@@ -304,7 +304,7 @@ Partial Public Class MainForm
 #End Region
 #Region "Object Node Manipulation"
     Private Sub unlockDiagram(ByVal DiagramType As String, ByRef currentNode As TreeNode)
-        Dim parent As TreeNode, blst As Boolean
+        Dim parent As TreeNode, unlocked As Boolean
         parent = currentNode
         Do
             ' The walk goes up while Tags are numeric entity IDs and stops at the category node,
@@ -315,8 +315,8 @@ Partial Public Class MainForm
                 Exit Do
             End If
         Loop
-        blst = thisDb.UnlockDiagram(DiagramType, currentNode.Tag, parent.Tag)
-        If blst = True Then
+        unlocked = thisDb.UnlockDiagram(DiagramType, currentNode.Tag, parent.Tag)
+        If unlocked = True Then
             MsgBox("Diagram has been unlocked.", vbInformation, "Diagram Unlocked")
         Else
             MsgBox("Failed to unlock diagram.", vbInformation, "Diagram Unlocked")
