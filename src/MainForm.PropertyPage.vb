@@ -23,8 +23,8 @@ Partial Public Class MainForm
         Dim rowGap = 10
         Dim ctlWidth = 200
         Dim ctlPad = 5
-        Dim pnlWidth = 500
-        Dim cmbHeight = 30
+        Dim textBoxWidth = 500
+        Dim rowHeight = 30
         ' The input column starts at 5 + 200 + 20 = 225, right of the 200-wide labels.
         Dim leftOfTextBox = ctlPad + ctlWidth + 20
         Dim nextTop = 5
@@ -68,7 +68,7 @@ Partial Public Class MainForm
                         cmb.Name = key
                         cmb.Location = New Point(leftOfTextBox, nextTop)
 
-                        cmb.Height = cmbHeight
+                        cmb.Height = rowHeight
                         ' The list is bound before the stored value is selected, since
                         ' SelectedItem is looked up in the bound list.
                         cmb.DataSource = schema.GetComboList(key)
@@ -81,7 +81,7 @@ Partial Public Class MainForm
                         End If
 
                         ' Combo, check and calc rows each advance 30 + 10 = 40 pixels.
-                        nextTop += cmbHeight + rowGap
+                        nextTop += rowHeight + rowGap
 
                         ' CHECKBOX **************************************
                     ElseIf key.Length >= 3 AndAlso key.Substring(0, 3) = "chk" Then
@@ -112,7 +112,7 @@ Partial Public Class MainForm
                             End If
                         End If
 
-                        nextTop += cmbHeight + rowGap
+                        nextTop += rowHeight + rowGap
 
                         ' CALC BOXES *******************************************
                     ElseIf key.Length >= 4 AndAlso key.Substring(0, 4) = "calc" Then
@@ -126,7 +126,7 @@ Partial Public Class MainForm
                         calc = New Label
                         calc.Name = key
                         calc.Location = New Point(leftOfTextBox, nextTop)
-                        calc.Height = cmbHeight
+                        calc.Height = rowHeight
 
                         ' DBNull is shown as an empty value.
                         If Convert.IsDBNull(currentObject.properties(key)) Then
@@ -137,7 +137,7 @@ Partial Public Class MainForm
 
                         SplitContainer2.Panel1.Controls.Add(calc)
 
-                        nextTop += cmbHeight + rowGap
+                        nextTop += rowHeight + rowGap
 
 
                     Else
@@ -165,8 +165,8 @@ Partial Public Class MainForm
                         End If
 
                         txt.Left = leftOfTextBox
-                        txt.Width = pnlWidth
-                        txt.Height = cmbHeight
+                        txt.Width = textBoxWidth
+                        txt.Height = rowHeight
 
                         ' Substring(3, 1) is the first character of the key after the "txt"
                         ' prefix. For example, key "_Notes" gives name "txt_Notes", which gets a

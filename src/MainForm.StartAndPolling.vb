@@ -117,7 +117,7 @@ Partial Public Class MainForm
         '--polling method - raised by thread
         '--thread is stopped while this is running
         '--compares onscreen data with database
-        Dim addList As New List(Of String)
+        Dim listTypes As New List(Of String)
 
         Try
             '-stop polling
@@ -127,21 +127,21 @@ Partial Public Class MainForm
             pollThread.Change(Timeout.Infinite, Timeout.Infinite)
             inPoll = True
 
-            Dim e As Object
-            For Each e In capability
-                addList.Add(e.listType)
+            Dim entry As Object
+            For Each entry In capability
+                listTypes.Add(entry.listType)
             Next
 
             ' Types are copied first because the loop below replaces entries in capability, and a
             ' For Each over an ArrayList that changes while being enumerated throws.
-            For Each n As String In addList
+            For Each listType As String In listTypes
                 Dim pos As Integer
                 For pos = 0 To capability.Count - 1
                     '--get the list model for this allocation
-                    If capability(pos).listType = n Then
-                        If Not capability(pos).version = thisDb.GetClassVersion(n) Then
+                    If capability(pos).listType = listType Then
+                        If Not capability(pos).version = thisDb.GetClassVersion(listType) Then
                             '--if there is a difference in versions then replace the list
-                            Dim listE As New OCDb.BO.ListEntity(n, frmProjectSelect.projectName.cnString, True)
+                            Dim listE As New OCDb.BO.ListEntity(listType, frmProjectSelect.projectName.cnString, True)
                             ' Any other code that locks capability is held off until the swap is
                             ' complete.
                             SyncLock capability
@@ -159,7 +159,7 @@ Partial Public Class MainForm
                                 ' The type nodes are the direct children of the root node, and each
                                 ' Tag holds the listType.
                                 For Each node In treeCapability.Nodes(0).Nodes
-                                    If node.Tag = n Then  '-allocation type node
+                                    If node.Tag = listType Then  '-allocation type node
                                         Dim count As Integer
                                         For count = 0 To listE.Count - 1
 

@@ -69,16 +69,16 @@ Partial Public Class MainForm
     Private Sub treeCapability_AfterLabelEdit(ByVal sender As System.Object, ByVal e As System.Windows.Forms.NodeLabelEditEventArgs) Handles treeCapability.AfterLabelEdit
         Dim objProps As New Dictionary(Of String, Object)
         Dim objID As Integer
-        Dim sn As TreeNode
-        sn = treeCapability.SelectedNode
-        Dim c As Object
+        Dim categoryNode As TreeNode
+        categoryNode = treeCapability.SelectedNode
+        Dim newEntity As Object
         Try
             If Not e.Label Is Nothing Then
                 If e.Label.Length > 0 Then
-                    Do Until sn.Parent.Parent Is Nothing
-                        sn = sn.Parent
+                    Do Until categoryNode.Parent.Parent Is Nothing
+                        categoryNode = categoryNode.Parent
                     Loop
-                    objProps.Add("entityType", sn.Tag)
+                    objProps.Add("entityType", categoryNode.Tag)
                     Dim plist() As String = Split(treeCapability.SelectedNode.Parent.Text, ":")
                     Dim nodeNumber As String
                     ' A parent text without a colon is taken as a category node, so the new node
@@ -103,11 +103,11 @@ Partial Public Class MainForm
                     ' up by the node's Tag.
                     treeCapability.SelectedNode.Tag = objID
                     treeCapability.SelectedNode.Parent.ImageIndex = 0
-                    c = GetCurrentObject(treeCapability.SelectedNode)
+                    newEntity = GetCurrentObject(treeCapability.SelectedNode)
                     ' The typed label is discarded and the text is rebuilt as "Number: Name" from
                     ' the stored record.
                     e.CancelEdit = True
-                    e.Node.Text = c.properties("Number") & ": " & c.properties("Name")
+                    e.Node.Text = newEntity.properties("Number") & ": " & newEntity.properties("Name")
                     e.Node.EndEdit(False)
                     Try
                         refreshPropertyPage(treeCapability.SelectedNode.Tag)
