@@ -1,4 +1,3 @@
-Imports System.Math
 Imports OCDb.BO
 Imports System.Windows.Forms
 Imports System.Data.SqlClient

@@ -30,8 +30,8 @@ Partial Public Class MainForm
     End Sub
 
     Private Sub UpdateNode(ByVal thisNode As TreeNode, ByVal properties As Dictionary(Of String, Object), ByVal topnode As TreeNode, ByVal parents As List(Of String()))
-        Dim strNumDots() As String
-        Dim strNum() As String
+        Dim textParts() As String
+        Dim numberParts() As String
         Dim newParentNumber As String = ""
         Dim parentNode As TreeNode = Nothing
         Dim oldParentNode As TreeNode = Nothing
@@ -82,36 +82,36 @@ Partial Public Class MainForm
                 Next
 
             Else  'Doesnt have any parents
-                strNumDots = Split(thisNode.Text, ":")
+                textParts = Split(thisNode.Text, ":")
                 ' With Show UID on the label shows the ID, so the number the node stands for is its
                 ' parent record's number and the last part of the new one: it differs only when the
                 ' item has moved to another parent.
                 If ShowUIDToolStripMenuItem.CheckState = CheckState.Checked Then
-                    strNumDots(0) = If(IsNumeric(thisNode.Parent.Tag), GetCurrentObject(thisNode.Parent)?.properties("Number") & ".", "") & Split(properties.Item("Number"), ".").Last()
+                    textParts(0) = If(IsNumeric(thisNode.Parent.Tag), GetCurrentObject(thisNode.Parent)?.properties("Number") & ".", "") & Split(properties.Item("Number"), ".").Last()
                 End If
-                If strNumDots(0) <> CStr(properties.Item("Number")) Then 'Number has been changed
+                If textParts(0) <> CStr(properties.Item("Number")) Then 'Number has been changed
                     'need to move the node/s
-                    strNum = Split(properties.Item("Number"), ".")
-                    If strNum.Count > 1 Then
-                        Dim iparentNodeCount As Integer = strNum.Count - 2
+                    numberParts = Split(properties.Item("Number"), ".")
+                    If numberParts.Count > 1 Then
+                        Dim iparentNodeCount As Integer = numberParts.Count - 2
                         For i As Integer = 0 To iparentNodeCount
-                            newParentNumber &= strNum(i) & "."
+                            newParentNumber &= numberParts(i) & "."
                         Next
                         newParentNumber = newParentNumber.Substring(0, newParentNumber.Length - 1)
                         parentNode = FindNode(topnode, newParentNumber)
-                    ElseIf strNum.Count = 1 Then
+                    ElseIf numberParts.Count = 1 Then
                         parentNode = topnode
                     End If
 
                     Dim newNode As TreeNode = thisNode.Clone
-                    Dim lNode As Integer = CInt(strNum(strNum.Count - 1))
+                    Dim position As Integer = CInt(numberParts(numberParts.Count - 1))
                     If ShowUIDToolStripMenuItem.CheckState = CheckState.Unchecked Then
                         newNode.Text = properties.Item("Number") & ": " & properties.Item("Name")
                     Else
                         newNode.Text = properties.Item("ID") & ": " & properties.Item("Name")
                     End If
 
-                    InsertNode(parentNode, newNode, lNode)
+                    InsertNode(parentNode, newNode, position)
 
                     oldParentNode = thisNode.Parent
                     RemoveNodes(thisNode)
@@ -124,7 +124,7 @@ Partial Public Class MainForm
                         PopulateRelationshipControls(GetCurrentObject(oldParentNode))
                     End If
 
-                ElseIf Trim(strNumDots(1)) <> CStr(properties.Item("Name")) Then 'name has been changed
+                ElseIf Trim(textParts(1)) <> CStr(properties.Item("Name")) Then 'name has been changed
                     If ShowUIDToolStripMenuItem.CheckState = CheckState.Unchecked Then
                         thisNode.Text = properties.Item("Number") & ": " & properties.Item("Name")
                     Else
@@ -203,7 +203,7 @@ Partial Public Class MainForm
 
     Private Function FindNode(ByRef topNode As TreeNode, ByVal parentNum As String) As TreeNode
         Dim node As TreeNode = Nothing
-        Dim strNumDots() As String
+        Dim textParts() As String
 
         For Each childnode As TreeNode In topNode.Nodes
             node = FindNode(childnode, parentNum)
@@ -213,9 +213,9 @@ Partial Public Class MainForm
             ' The match is on the Number: the text before the first colon, or the record's Number
             ' when ShowUID is checked and the text shows the ID. Descendants are searched first, and
             ' Nothing is returned when no node matches.
-            strNumDots = Split(topNode.Text, ":")
-            If ShowUIDToolStripMenuItem.CheckState = CheckState.Checked AndAlso IsNumeric(topNode.Tag) Then strNumDots(0) = CStr(GetCurrentObject(topNode)?.properties("Number"))
-            If strNumDots(0) = parentNum Then
+            textParts = Split(topNode.Text, ":")
+            If ShowUIDToolStripMenuItem.CheckState = CheckState.Checked AndAlso IsNumeric(topNode.Tag) Then textParts(0) = CStr(GetCurrentObject(topNode)?.properties("Number"))
+            If textParts(0) = parentNum Then
                 node = topNode
             End If
         End If
