@@ -20,11 +20,11 @@ Partial Public Class MainForm
     ''' text box. Keys rejected by IsValid get no control.
     ''' </summary>
     Public Sub LoadPropertyControls(ByVal currentObject As BO.Entity)
-        Dim ctlHeight = 10
+        Dim rowGap = 10
         Dim ctlWidth = 200
         Dim ctlPad = 5
-        Dim pnlWidth = 500
-        Dim cmbHeight = 30
+        Dim textBoxWidth = 500
+        Dim rowHeight = 30
         ' The input column starts at 5 + 200 + 20 = 225, right of the 200-wide labels.
         Dim leftOfTextBox = ctlPad + ctlWidth + 20
         Dim nextTop = 5
@@ -68,7 +68,7 @@ Partial Public Class MainForm
                         cmb.Name = key
                         cmb.Location = New Point(leftOfTextBox, nextTop)
 
-                        cmb.Height = cmbHeight
+                        cmb.Height = rowHeight
                         ' The list is bound before the stored value is selected, since
                         ' SelectedItem is looked up in the bound list.
                         cmb.DataSource = schema.GetComboList(key)
@@ -81,7 +81,7 @@ Partial Public Class MainForm
                         End If
 
                         ' Combo, check and calc rows each advance 30 + 10 = 40 pixels.
-                        nextTop += cmbHeight + ctlHeight
+                        nextTop += rowHeight + rowGap
 
                         ' CHECKBOX **************************************
                     ElseIf key.Length >= 3 AndAlso key.Substring(0, 3) = "chk" Then
@@ -112,7 +112,7 @@ Partial Public Class MainForm
                             End If
                         End If
 
-                        nextTop += cmbHeight + ctlHeight
+                        nextTop += rowHeight + rowGap
 
                         ' CALC BOXES *******************************************
                     ElseIf key.Length >= 4 AndAlso key.Substring(0, 4) = "calc" Then
@@ -126,7 +126,7 @@ Partial Public Class MainForm
                         calc = New Label
                         calc.Name = key
                         calc.Location = New Point(leftOfTextBox, nextTop)
-                        calc.Height = cmbHeight
+                        calc.Height = rowHeight
 
                         ' DBNull is shown as an empty value.
                         If Convert.IsDBNull(currentObject.properties(key)) Then
@@ -137,12 +137,12 @@ Partial Public Class MainForm
 
                         SplitContainer2.Panel1.Controls.Add(calc)
 
-                        nextTop += cmbHeight + ctlHeight
+                        nextTop += rowHeight + rowGap
 
 
                     Else
                         ' TEXT BOXES *************************************************
-                        Dim parts = BreakUpper(key.Substring(0))
+                        Dim parts = BreakUpper(key)
                         labelText = parts(0)
                         For i As Integer = 1 To parts.Length - 1
                             labelText = labelText + " " + parts(i)
@@ -165,8 +165,8 @@ Partial Public Class MainForm
                         End If
 
                         txt.Left = leftOfTextBox
-                        txt.Width = pnlWidth
-                        txt.Height = cmbHeight
+                        txt.Width = textBoxWidth
+                        txt.Height = rowHeight
 
                         ' Substring(3, 1) is the first character of the key after the "txt"
                         ' prefix. For example, key "_Notes" gives name "txt_Notes", which gets a
@@ -186,7 +186,7 @@ Partial Public Class MainForm
 
                         ' The step depends on the actual height: 150 + 10 for a multiline box, 30
                         ' + 10 otherwise.
-                        nextTop = nextTop + txt.Height + ctlHeight
+                        nextTop = nextTop + txt.Height + rowGap
 
                     End If
 
@@ -258,7 +258,7 @@ Partial Public Class MainForm
         Try
             ' Enter saves the record. Single-line boxes swallow the key, while multiline boxes
             ' still receive it as a new line.
-            If e.KeyChar = Chr(13) Then
+            If e.KeyChar = ControlChars.Cr Then
                 updateCurrentRecord()
                 e.Handled = True
                 If CType(sender, TextBox).Multiline Then
@@ -499,10 +499,10 @@ Partial Public Class MainForm
         txtRelDescription.Clear()
 
         Try
-            If GetCurrentObject(CType(treeCapability.SelectedNode, TreeNode)) IsNot Nothing Then
+            If GetCurrentObject(treeCapability.SelectedNode) IsNot Nothing Then
                 Dim pType As String = GetCurrentObject(treeCapability.SelectedNode).properties("entityType")
                 Dim i, j, rID As Integer
-                Dim mapNode As String
+                Dim childMap As String
                 Dim rType As String
                 Dim currentNode As TreeNode = treeRel.SelectedNode
 
@@ -540,14 +540,14 @@ Partial Public Class MainForm
                 ' receives a relationship Tag.
                 If currentNode.Parent IsNot Nothing Then currentNode = currentNode.Parent
 
-                mapNode = schema.GetChildMap(pType, currentNode.Tag)
+                childMap = schema.GetChildMap(pType, currentNode.Tag)
 
                 ' The root node's text is the child-map name. Only capability lists whose listType
                 ' equals it supply the choices.
-                treeChoice.Nodes.Add(mapNode)
+                treeChoice.Nodes.Add(childMap)
                 For i = 0 To capability.Count - 1
                     If capability.Item(i) IsNot Nothing Then
-                        If capability.Item(i).listType = mapNode Then
+                        If capability.Item(i).listType = childMap Then
                             For j = 0 To capability.Item(i).Count - 1
                                 treeChoice.Nodes(0).Nodes.Add(New TreeNode)
                                 treeChoice.Nodes(0).LastNode.Text = capability.Item(i)(j).properties("Number") & _

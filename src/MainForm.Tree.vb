@@ -1,11 +1,8 @@
 Imports OCDb.BO
-Imports OCDb.UTIL
 Imports System.Runtime.Serialization.Formatters.Binary
 Imports System.Threading
 Imports System.Xml.Serialization
-Imports OCDb.IMG
 Imports System.ComponentModel
-Imports OCDb.IM
 
 Partial Public Class MainForm
     Inherits System.Windows.Forms.Form
@@ -33,9 +30,9 @@ Partial Public Class MainForm
     End Sub
 
     Private Sub UpdateNode(ByVal thisNode As TreeNode, ByVal properties As Dictionary(Of String, Object), ByVal topnode As TreeNode, ByVal parents As List(Of String()))
-        Dim strNumDots() As String
-        Dim strNum() As String
-        Dim strNewNum As String = ""
+        Dim textParts() As String
+        Dim numberParts() As String
+        Dim newParentNumber As String = ""
         Dim parentNode As TreeNode = Nothing
         Dim oldParentNode As TreeNode = Nothing
         Dim found As Boolean = False
@@ -85,36 +82,36 @@ Partial Public Class MainForm
                 Next
 
             Else  'Doesnt have any parents
-                strNumDots = Split(thisNode.Text, ":")
+                textParts = Split(thisNode.Text, ":")
                 ' With Show UID on the label shows the ID, so the number the node stands for is its
                 ' parent record's number and the last part of the new one: it differs only when the
                 ' item has moved to another parent.
                 If ShowUIDToolStripMenuItem.CheckState = CheckState.Checked Then
-                    strNumDots(0) = If(IsNumeric(thisNode.Parent.Tag), GetCurrentObject(thisNode.Parent)?.properties("Number") & ".", "") & Split(properties.Item("Number"), ".").Last()
+                    textParts(0) = If(IsNumeric(thisNode.Parent.Tag), GetCurrentObject(thisNode.Parent)?.properties("Number") & ".", "") & Split(properties.Item("Number"), ".").Last()
                 End If
-                If strNumDots(0) <> CStr(properties.Item("Number")) Then 'Number has been changed
+                If textParts(0) <> CStr(properties.Item("Number")) Then 'Number has been changed
                     'need to move the node/s
-                    strNum = Split(properties.Item("Number"), ".")
-                    If strNum.Count > 1 Then
-                        Dim iparentNodeCount As Integer = strNum.Count - 2
+                    numberParts = Split(properties.Item("Number"), ".")
+                    If numberParts.Count > 1 Then
+                        Dim iparentNodeCount As Integer = numberParts.Count - 2
                         For i As Integer = 0 To iparentNodeCount
-                            strNewNum &= strNum(i) & "."
+                            newParentNumber &= numberParts(i) & "."
                         Next
-                        strNewNum = strNewNum.Substring(0, strNewNum.Length - 1)
-                        parentNode = FindNode(topnode, strNewNum)
-                    ElseIf strNum.Count = 1 Then
+                        newParentNumber = newParentNumber.Substring(0, newParentNumber.Length - 1)
+                        parentNode = FindNode(topnode, newParentNumber)
+                    ElseIf numberParts.Count = 1 Then
                         parentNode = topnode
                     End If
 
                     Dim newNode As TreeNode = thisNode.Clone
-                    Dim lNode As Integer = CInt(strNum(strNum.Count - 1))
+                    Dim position As Integer = CInt(numberParts(numberParts.Count - 1))
                     If ShowUIDToolStripMenuItem.CheckState = CheckState.Unchecked Then
                         newNode.Text = properties.Item("Number") & ": " & properties.Item("Name")
                     Else
                         newNode.Text = properties.Item("ID") & ": " & properties.Item("Name")
                     End If
 
-                    InsertNode(parentNode, newNode, lNode)
+                    InsertNode(parentNode, newNode, position)
 
                     oldParentNode = thisNode.Parent
                     RemoveNodes(thisNode)
@@ -127,7 +124,7 @@ Partial Public Class MainForm
                         PopulateRelationshipControls(GetCurrentObject(oldParentNode))
                     End If
 
-                ElseIf Trim(strNumDots(1)) <> CStr(properties.Item("Name")) Then 'name has been changed
+                ElseIf Trim(textParts(1)) <> CStr(properties.Item("Name")) Then 'name has been changed
                     If ShowUIDToolStripMenuItem.CheckState = CheckState.Unchecked Then
                         thisNode.Text = properties.Item("Number") & ": " & properties.Item("Name")
                     Else
@@ -206,7 +203,7 @@ Partial Public Class MainForm
 
     Private Function FindNode(ByRef topNode As TreeNode, ByVal parentNum As String) As TreeNode
         Dim node As TreeNode = Nothing
-        Dim strNumDots() As String
+        Dim textParts() As String
 
         For Each childnode As TreeNode In topNode.Nodes
             node = FindNode(childnode, parentNum)
@@ -216,9 +213,9 @@ Partial Public Class MainForm
             ' The match is on the Number: the text before the first colon, or the record's Number
             ' when ShowUID is checked and the text shows the ID. Descendants are searched first, and
             ' Nothing is returned when no node matches.
-            strNumDots = Split(topNode.Text, ":")
-            If ShowUIDToolStripMenuItem.CheckState = CheckState.Checked AndAlso IsNumeric(topNode.Tag) Then strNumDots(0) = CStr(GetCurrentObject(topNode)?.properties("Number"))
-            If strNumDots(0) = parentNum Then
+            textParts = Split(topNode.Text, ":")
+            If ShowUIDToolStripMenuItem.CheckState = CheckState.Checked AndAlso IsNumeric(topNode.Tag) Then textParts(0) = CStr(GetCurrentObject(topNode)?.properties("Number"))
+            If textParts(0) = parentNum Then
                 node = topNode
             End If
         End If
@@ -239,35 +236,35 @@ Partial Public Class MainForm
 
     End Sub
 
-    Private Sub RemoveNode(ByRef parentNode As TreeNode, ByRef cls As ListEntity)
+    Private Sub RemoveNode(ByRef thisNode As TreeNode, ByRef entities As ListEntity)
         Dim group As New List(Of String())
         Dim iCompPos As Integer = 0
-        Dim bStillComp As Boolean = False
+        Dim keepNode As Boolean = False
 
         If Me.InvokeRequired Then
-            Me.Invoke(New RemoveNodeDelegate(AddressOf RemoveNode), New Object() {parentNode, cls})
+            Me.Invoke(New RemoveNodeDelegate(AddressOf RemoveNode), New Object() {thisNode, entities})
         Else
 
             ' Children are handled first, so a subtree is pruned from the bottom up.
-            For Each node As TreeNode In New ArrayList(parentNode.Nodes)
-                RemoveNode(node, cls)
+            For Each node As TreeNode In New ArrayList(thisNode.Nodes)
+                RemoveNode(node, entities)
             Next
 
-            For i As Integer = 0 To cls.Count - 1
+            For i As Integer = 0 To entities.Count - 1
                 ' A node is kept only if its item is still in the list and either has no parents
                 ' or lists this node's tree parent among them (index 2 of each parent entry).
                 ' Nodes being edited are never removed.
-                If cls.Item(i).properties.Item("ID") = parentNode.Tag Then
-                    bStillComp = True
+                If entities.Item(i).properties.Item("ID") = thisNode.Tag Then
+                    keepNode = True
                     iCompPos = i
 
-                    If bStillComp Then
-                        group = cls.Item(iCompPos).GetParents()
+                    If keepNode Then
+                        group = entities.Item(iCompPos).GetParents()
                         If group.Count > 0 Then
-                            bStillComp = False
+                            keepNode = False
                             For Each gr As String() In group
-                                If gr(2) = parentNode.Parent.Tag Then
-                                    bStillComp = True
+                                If gr(2) = thisNode.Parent.Tag Then
+                                    keepNode = True
                                     Exit For
                                 End If
                             Next
@@ -278,9 +275,9 @@ Partial Public Class MainForm
                 End If
             Next
 
-            If Not bStillComp And Not parentNode.IsEditing Then
-                Dim oldParent As TreeNode = parentNode.Parent
-                oldParent.Nodes.Remove(parentNode)
+            If Not keepNode And Not thisNode.IsEditing Then
+                Dim oldParent As TreeNode = thisNode.Parent
+                oldParent.Nodes.Remove(thisNode)
             End If
         End If
     End Sub
@@ -325,10 +322,9 @@ Partial Public Class MainForm
     End Sub
 
     Public Function BreakUpper(ByVal sInput As String) As String()
-        Dim s As String = ""
-        Dim ss(0) As String
-        ss(0) = ""
-        Dim tt As Integer = 0
+        Dim parts(0) As String
+        parts(0) = ""
+        Dim partIndex As Integer = 0
 
         ' A capital in the first position does not start a new part. Consecutive capitals split
         ' one by one: "ABCThing" gives "A", "B", "C", "Thing". An empty input returns one empty
@@ -336,12 +332,12 @@ Partial Public Class MainForm
         For n = 0 To sInput.Length - 1
             Dim c As String = sInput.Substring(n, 1)
             If "ABCDEFGHIJKLMNOPQRSTUVWXYZ".Contains(c) And n > 0 Then
-                tt += 1
-                ReDim Preserve ss(tt)
+                partIndex += 1
+                ReDim Preserve parts(partIndex)
             End If
-            ss(tt) &= c
+            parts(partIndex) &= c
         Next
-        Return ss
+        Return parts
     End Function
 
     Private Sub CapabilityLoad() 'used at the start of the program when loadingform.vb is called
@@ -373,9 +369,8 @@ Partial Public Class MainForm
     End Sub
 
     Private Sub refreshTree()
-        Dim i, topNodeCount, topNodecount2 As Integer
+        Dim topNodeCount, topNodecount2 As Integer
         Dim topNode As TreeNode
-        Dim highLineText As String = ""
         Dim loopCount As Integer = 0
         Dim numOfCategories As Integer = schema.categories.Count
 
@@ -416,7 +411,6 @@ Partial Public Class MainForm
                     For topNodecount2 = 0 To capability.Item(topNodeCount).Count - 1
 
                         'Populate the tree by starting with the objects with "Subdivided by" properties
-                        highLineText = capability.Item(topNodeCount).listType
                         ' Only top items start a branch. Every other item is reached through
                         ' AddChildNodes from its top item.
                         If capability.Item(topNodeCount)(topNodecount2).IsTopNode Then
@@ -456,10 +450,9 @@ Partial Public Class MainForm
         End Try
     End Sub
 
-    Private Sub AddChildNodes(ByRef parentNode As TreeNode, ByRef parentObject As Entity, ByRef capabilityNodes As List(Of Entity))
+    Private Sub AddChildNodes(ByRef parentNode As TreeNode, ByRef parentObject As Entity, ByRef entities As List(Of Entity))
         Dim childNode As TreeNode
         Dim relatedItems As List(Of String()), item As String()
-        Dim bReturn As Boolean = True
 
         Dim childobject As Entity = Nothing
 
@@ -484,9 +477,9 @@ Partial Public Class MainForm
 
                     'find the object that corresponds to this.
                     childobject = Nothing
-                    For i As Integer = 0 To capabilityNodes.Count - 1
-                        If capabilityNodes.Item(i).properties.Item("ID") = item(0) Then
-                            childobject = capabilityNodes.Item(i)
+                    For i As Integer = 0 To entities.Count - 1
+                        If entities.Item(i).properties.Item("ID") = item(0) Then
+                            childobject = entities.Item(i)
                         End If
                     Next
 
@@ -494,7 +487,7 @@ Partial Public Class MainForm
                     ' choice below sees its final child count. The structure below an item must
                     ' have no cycles, because each related item is expanded again here. An item
                     ' missing from the list (added since it was loaded) gets no subtree.
-                    If childobject IsNot Nothing Then AddChildNodes(childNode, childobject, capabilityNodes)
+                    If childobject IsNot Nothing Then AddChildNodes(childNode, childobject, entities)
 
                     'regardless of the sub children count
                     'set the image according to whether the class node has subnode entities.

@@ -8,7 +8,6 @@ Partial Public Class MainForm
 
 #Region "User Interface"
     Private Sub treeCapability_AfterSelect(sender As Object, e As TreeViewEventArgs) Handles treeCapability.AfterSelect
-        Dim thisNode As TreeNode
         If e.Node.Parent Is Nothing Then
             Try
                 DisplayCategoryName(treeCapability.SelectedNode.Tag)
@@ -18,10 +17,6 @@ Partial Public Class MainForm
         ElseIf e.Node.Parent.Parent Is Nothing Then
             DisplayCategoryName(treeCapability.SelectedNode.Tag)
         Else
-            thisNode = e.Node
-            Do Until thisNode.Parent.Parent Is Nothing
-                thisNode = thisNode.Parent
-            Loop
             ' Empty text marks a node just inserted and still waiting for its label. It has no ID
             ' yet, so editing starts and the property page is not loaded.
             If treeCapability.SelectedNode.Text = "" Then
@@ -74,16 +69,16 @@ Partial Public Class MainForm
     Private Sub treeCapability_AfterLabelEdit(ByVal sender As System.Object, ByVal e As System.Windows.Forms.NodeLabelEditEventArgs) Handles treeCapability.AfterLabelEdit
         Dim objProps As New Dictionary(Of String, Object)
         Dim objID As Integer
-        Dim sn As TreeNode
-        sn = treeCapability.SelectedNode
-        Dim c As Object
+        Dim categoryNode As TreeNode
+        categoryNode = treeCapability.SelectedNode
+        Dim newEntity As Object
         Try
             If Not e.Label Is Nothing Then
                 If e.Label.Length > 0 Then
-                    Do Until sn.Parent.Parent Is Nothing
-                        sn = sn.Parent
+                    Do Until categoryNode.Parent.Parent Is Nothing
+                        categoryNode = categoryNode.Parent
                     Loop
-                    objProps.Add("entityType", sn.Tag)
+                    objProps.Add("entityType", categoryNode.Tag)
                     Dim plist() As String = Split(treeCapability.SelectedNode.Parent.Text, ":")
                     Dim nodeNumber As String
                     ' A parent text without a colon is taken as a category node, so the new node
@@ -108,11 +103,11 @@ Partial Public Class MainForm
                     ' up by the node's Tag.
                     treeCapability.SelectedNode.Tag = objID
                     treeCapability.SelectedNode.Parent.ImageIndex = 0
-                    c = GetCurrentObject(treeCapability.SelectedNode)
+                    newEntity = GetCurrentObject(treeCapability.SelectedNode)
                     ' The typed label is discarded and the text is rebuilt as "Number: Name" from
                     ' the stored record.
                     e.CancelEdit = True
-                    e.Node.Text = c.properties("Number") & ": " & c.properties("Name")
+                    e.Node.Text = newEntity.properties("Number") & ": " & newEntity.properties("Name")
                     e.Node.EndEdit(False)
                     Try
                         refreshPropertyPage(treeCapability.SelectedNode.Tag)
@@ -122,7 +117,7 @@ Partial Public Class MainForm
 
                 Else
                     e.CancelEdit = True
-                    MessageBox.Show("Invalid tree node label." & Microsoft.VisualBasic.ChrW(13) & "The label cannot be blank", "Node Label Edit")
+                    MessageBox.Show("Invalid tree node label." & ControlChars.Cr & "The label cannot be blank", "Node Label Edit")
                     e.Node.BeginEdit()
                 End If
                 ' Label editing is switched on only for a new node's first edit and is turned off
@@ -257,7 +252,7 @@ Partial Public Class MainForm
                                 treeCapability.SelectedNode.BeginEdit()
                             End If
                         Else
-                            MessageBox.Show("No tree node selected or selected node is a root node." & Microsoft.VisualBasic.ChrW(13) & "Editing of root nodes is not allowed.", "Invalid selection")
+                            MessageBox.Show("No tree node selected or selected node is a root node." & ControlChars.Cr & "Editing of root nodes is not allowed.", "Invalid selection")
                         End If
                     End If
                 Case "deleteNode"
@@ -309,7 +304,7 @@ Partial Public Class MainForm
 #End Region
 #Region "Object Node Manipulation"
     Private Sub unlockDiagram(ByVal DiagramType As String, ByRef currentNode As TreeNode)
-        Dim parent As TreeNode, blst As Boolean
+        Dim parent As TreeNode, unlocked As Boolean
         parent = currentNode
         Do
             ' The walk goes up while Tags are numeric entity IDs and stops at the category node,
@@ -320,8 +315,8 @@ Partial Public Class MainForm
                 Exit Do
             End If
         Loop
-        blst = thisDb.UnlockDiagram(DiagramType, currentNode.Tag, parent.Tag)
-        If blst = True Then
+        unlocked = thisDb.UnlockDiagram(DiagramType, currentNode.Tag, parent.Tag)
+        If unlocked = True Then
             MsgBox("Diagram has been unlocked.", vbInformation, "Diagram Unlocked")
         Else
             MsgBox("Failed to unlock diagram.", vbInformation, "Diagram Unlocked")
@@ -366,7 +361,6 @@ Partial Public Class MainForm
         Dim OK As Integer, OKtoALL As Integer
 
         Dim currentEntity As Entity
-        Dim bIsCloned As Boolean = False
         ' The entity is captured before deleting, because DeleteRecursive removes it from its
         ' capability list and a later lookup would find nothing.
         currentEntity = GetCurrentObject(mySelectedNode)
@@ -423,8 +417,8 @@ Partial Public Class MainForm
     End Sub
 
     Private Sub DeleteRecursive(ByRef n As TreeNode)
-        Dim thisEntity As Entity, thisNode As TreeNode
-        Dim CatIndex As Integer, SubIndex As Object
+        Dim thisNode As TreeNode
+        Dim CatIndex, SubIndex As Integer
         Dim entType As String
 
         ' The type is read before anything is removed, because GetCurrentObject walks up from n to
