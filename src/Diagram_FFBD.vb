@@ -28,7 +28,7 @@ Public Class Diagram_FFBD
     ''' The current zoom transform. Paint draws through it and TransformPoint inverts it. Its first
     ''' element is the scale that the zoom limits test.
     ''' </summary>
-    Private X As New System.Drawing.Drawing2D.Matrix
+    Private viewMatrix As New System.Drawing.Drawing2D.Matrix
     Private mPicture As Picture_FFBD
     Private mStartPoint As Point
     Private mCurrentPoint As Point
@@ -52,7 +52,7 @@ Public Class Diagram_FFBD
         m_writePerm = writePerms
         _FFBDLock = FFBDLock
         ' Zoom starts at scale 1.
-        X.Reset()
+        viewMatrix.Reset()
         Me.Text = parentNode.Text
         picCanvas.Size = Panel1.Size
         Try
@@ -334,7 +334,7 @@ Public Class Diagram_FFBD
     End Sub
     Private Sub picCanvas_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles picCanvas.Paint
         Try
-            mPicture.Draw(e.Graphics, X)
+            mPicture.Draw(e.Graphics, viewMatrix)
             ' The drag outline is drawn after the picture so it stays on top.
             If isMoving Then
                 Using pen As Pen = New Pen(Brushes.Black)
@@ -1159,10 +1159,10 @@ Public Class Diagram_FFBD
         Try
             ' The inverse is built from a clone so the live zoom matrix used by Paint is never
             ' inverted.
-            Dim inverseX As System.Drawing.Drawing2D.Matrix = X.Clone()
-            inverseX.Invert()
-            inverseX.TransformPoints(pts)
-            inverseX.Dispose()
+            Dim inverseMatrix As System.Drawing.Drawing2D.Matrix = viewMatrix.Clone()
+            inverseMatrix.Invert()
+            inverseMatrix.TransformPoints(pts)
+            inverseMatrix.Dispose()
             newpts = New Point(pts(0).X, pts(0).Y)
         Catch E As Exception
             Dim sMsg As String = Nothing
@@ -1186,14 +1186,14 @@ Public Class Diagram_FFBD
             ' Zooming is free between 0.3 and 3.4. Below 0.3 only zooming in is allowed, and above
             ' 3.4 only zooming out. At exactly 0.3 or 3.4 nothing happens. VB binds And before Or
             ' here.
-            If X.Elements(0) > 0.3 And X.Elements(0) < 3.4 Or (X.Elements(0) < 0.3 And e.Delta > 0) Or (X.Elements(0) > 3.4 And e.Delta < 0) Then
+            If viewMatrix.Elements(0) > 0.3 And viewMatrix.Elements(0) < 3.4 Or (viewMatrix.Elements(0) < 0.3 And e.Delta > 0) Or (viewMatrix.Elements(0) > 3.4 And e.Delta < 0) Then
                 If e.Delta > 0 Then  'zoom in
                     zoomfactor = 1.25D
                 Else  'zoom out
                     zoomfactor = 0.8D
                 End If
 
-                X.Scale(zoomfactor, zoomfactor, System.Drawing.Drawing2D.MatrixOrder.Append)
+                viewMatrix.Scale(zoomfactor, zoomfactor, System.Drawing.Drawing2D.MatrixOrder.Append)
                 ' The control's own Scale also moves it, so the location is put back to the panel
                 ' origin afterwards.
                 picCanvas.Scale(New SizeF(zoomfactor, zoomfactor))
@@ -1229,7 +1229,7 @@ Public Class Diagram_FFBD
 
                 Dim pts() As PointF = New PointF() {New PointF(dimArray(2) + dimArray(4) - dimArray(0), dimArray(3) + dimArray(5) - dimArray(1))}
 
-                X.TransformPoints(pts)
+                viewMatrix.TransformPoints(pts)
 
                 picCanvas.Size = New Size(CInt(pts(0).X), CInt(pts(0).Y))
             End If

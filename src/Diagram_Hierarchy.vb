@@ -8,7 +8,7 @@ Public Class Diagram_Hierarchy
     ''' View transform shared by drawing, hit testing and canvas sizing. Elements(0) is its
     ''' horizontal scale.
     ''' </summary>
-    Friend X As New Drawing2D.Matrix()
+    Friend viewMatrix As New Drawing2D.Matrix()
     Private _levels As Integer
 
     Public Property parentNode() As TreeNode
@@ -95,7 +95,7 @@ Public Class Diagram_Hierarchy
         End Select
         Me.Text = parentNode.Text
         ' Identity matrix, which means zoom 1.
-        X.Reset()
+        viewMatrix.Reset()
         Try
             mPicture = New Picture_Hierarchy(500, 500, entityType, "Hierarchy")
             LoadDiagram()
@@ -173,9 +173,9 @@ Public Class Diagram_Hierarchy
                 ' steps of 0.8 below undo those that picCanvas_MouseWheel took (one refused at its
                 ' limit is not counted), also when the save fails, so the starting zoom returns.
                 For i = 0 To 3
-                    Dim zoom As Single = X.Elements(0)
+                    Dim zoom As Single = viewMatrix.Elements(0)
                     picCanvas_MouseWheel(sender, zoomInArgs)
-                    If X.Elements(0) <> zoom Then steps += 1
+                    If viewMatrix.Elements(0) <> zoom Then steps += 1
                 Next
                 Try
                     Using bm As Bitmap = GetControlImage(picCanvas)
@@ -270,9 +270,9 @@ Public Class Diagram_Hierarchy
             ' that band, only a step back toward it is taken. Starting at 1, zooming out goes 0.8,
             ' 0.64, 0.512, 0.41, 0.33, 0.26 and then stops. Zooming in goes 1.25, 1.56, 1.95,
             ' 2.44, 3.05, 3.81 and then stops.
-            If ((X.Elements(0) > 0.3) And (X.Elements(0) < 3.4)) Or
-               ((X.Elements(0) < 0.3) And (e.Delta > 0)) Or
-               ((X.Elements(0) > 3.4) And (e.Delta < 0)) Then
+            If ((viewMatrix.Elements(0) > 0.3) And (viewMatrix.Elements(0) < 3.4)) Or
+               ((viewMatrix.Elements(0) < 0.3) And (e.Delta > 0)) Or
+               ((viewMatrix.Elements(0) > 3.4) And (e.Delta < 0)) Then
                 If e.Delta > 0 Then
                     Zoom = 1.25
                 Else
@@ -281,7 +281,7 @@ Public Class Diagram_Hierarchy
                 ' Append applies the new scale after the existing transform, so the drawing scales
                 ' about the picture origin. The PictureBox is scaled by the same factor, so its
                 ' size keeps matching the drawing.
-                X.Scale(Zoom, Zoom, MatrixOrder.Append)
+                viewMatrix.Scale(Zoom, Zoom, MatrixOrder.Append)
                 picCanvas.Scale(New SizeF(Zoom, Zoom))
                 ' Control.Scale also scales the location, so the canvas is put back at the panel's
                 ' top-left corner.
@@ -299,13 +299,13 @@ Public Class Diagram_Hierarchy
     End Sub
     Private Function TransformPoint(Xpt As Integer, Ypt As Integer) As Point
         Dim pt(0) As Point
-        ' Inverting a clone leaves the view matrix X unchanged. If the transform fails, the
+        ' Inverting a clone leaves viewMatrix unchanged. If the transform fails, the
         ' message is shown and (0, 0) is returned.
-        Dim newX As Matrix = X.Clone
+        Dim inverseMatrix As Matrix = viewMatrix.Clone
         pt(0) = New Point(Xpt, Ypt)
         Try
-            newX.Invert()
-            newX.TransformPoints(pt)
+            inverseMatrix.Invert()
+            inverseMatrix.TransformPoints(pt)
             TransformPoint = New Point(pt(0).X, pt(0).Y)
         Catch ex As Exception
             Dim msg As String = Nothing
@@ -315,13 +315,13 @@ Public Class Diagram_Hierarchy
             Loop
             MsgBox("Error tranforming point: " & msg, MsgBoxStyle.Critical)
         End Try
-        newX.Dispose()
+        inverseMatrix.Dispose()
 
     End Function
 
     Private Sub picCanvas_Paint(sender As Object, e As PaintEventArgs) Handles picCanvas.Paint
         Try
-            mPicture.Draw(e.Graphics, X)
+            mPicture.Draw(e.Graphics, viewMatrix)
         Catch ex As System.Exception
             Dim msg As String = Nothing
             Do While Not ex Is Nothing
@@ -337,10 +337,10 @@ Public Class Diagram_Hierarchy
         Try
             If mPicture IsNot Nothing Then
                 Pt(0) = New PointF(mPicture.size.width, mPicture.size.height)
-                ' In this form X only receives Reset and Scale, so mapping the picture's far
+                ' In this form viewMatrix only receives Reset and Scale, so mapping the picture's far
                 ' corner gives the canvas size at the current zoom. A 1000 x 600 picture at zoom
                 ' 1.25 gives a 1250 x 750 canvas.
-                X.TransformPoints(Pt)
+                viewMatrix.TransformPoints(Pt)
                 picCanvas.Size = New Size(Pt(0).X, Pt(0).Y)
             End If
         Catch ex As Exception
@@ -457,7 +457,7 @@ Public Class Diagram_Hierarchy
     End Sub
 
     ''' <summary>
-    ''' Builds a fresh picture at the chosen depth. The zoom held in X is kept, and the Show UID
+    ''' Builds a fresh picture at the chosen depth. The zoom held in viewMatrix is kept, and the Show UID
     ''' check is set again from the new picture in LoadDiagram.
     ''' </summary>
     Private Sub ResetLevel(level As Integer)

@@ -52,7 +52,7 @@ Public Class Diagram_Interface
     Private _diagramSchema As String
     Private _writePerm As Boolean
     Private _DiagramLock As DiagramLock
-    Private X As New Matrix
+    Private viewMatrix As New Matrix
     Private mPicture As Picture_Interface
     Private mStartPoint As Point
     Private mCurrentPoint As Point
@@ -74,7 +74,7 @@ Public Class Diagram_Interface
         _DiagramLock = diagramLock
 
         ' The identity matrix means a scale of 1 and no offset.
-        X.Reset()
+        viewMatrix.Reset()
         Me.Text = parentNode.Text
         picCanvas.Size = Panel1.Size
 
@@ -408,9 +408,9 @@ Public Class Diagram_Interface
 
         Try
 
-            ' The picture draws itself through X. The drag outline is drawn on top only while a
+            ' The picture draws itself through viewMatrix. The drag outline is drawn on top only while a
             ' move is in progress.
-            mPicture.Draw(e.Graphics, X)
+            mPicture.Draw(e.Graphics, viewMatrix)
 
             If isMoving Then
                 Using pen1 As New Pen(Brushes.Black)
@@ -447,7 +447,7 @@ Public Class Diagram_Interface
                 Call ResizeCanvas() 'Make sure the canvas size is correct before capture image in case window is being displayed.
                 Dim arg As New MouseEventArgs(MouseButtons.Middle, 0, 0, 0, 120)
                 ' Four zoom steps make the view up to 1.25^4 ≈ 2.44 times larger, within the 3.4
-                ' limit. Only X and the canvas change, not the element coordinates held in
+                ' limit. Only viewMatrix and the canvas change, not the element coordinates held in
                 ' mPicture, so the enlargement affects the captured JPEG.
                 For ij As Integer = 0 To 3
                     Call picCanvas_MouseWheel(sender, arg)
@@ -514,9 +514,9 @@ Public Class Diagram_Interface
                 ' the wheel would resize a selected entity instead of zooming.
                 If mPicture.SelectedElement IsNot Nothing Then mPicture.SelectedElement.Value.IsSelected = False : mPicture.SelectedElement = Nothing
                 For ij As Integer = 0 To 3
-                    Dim scale As Single = X.Elements(0)
+                    Dim scale As Single = viewMatrix.Elements(0)
                     Call picCanvas_MouseWheel(sender, argIn)
-                    If X.Elements(0) <> scale Then steps += 1
+                    If viewMatrix.Elements(0) <> scale Then steps += 1
                 Next
                 Try
                     ' The image is always written in JPEG format, whichever filter is chosen.
@@ -875,7 +875,7 @@ Public Class Diagram_Interface
     End Sub
 
     ''' <summary>
-    ''' Converts a canvas pixel position to drawing coordinates by inverting a copy of X, leaving X
+    ''' Converts a canvas pixel position to drawing coordinates by inverting a copy of viewMatrix, leaving viewMatrix
     ''' itself unchanged. At scale 1.25, pixel (250, 125) maps to (200, 100). If inversion fails,
     ''' (0, 0) is returned.
     ''' </summary>
@@ -885,16 +885,16 @@ Public Class Diagram_Interface
         Dim mpt(0) As Point
         mpt(0) = New Point(Xpt, Ypt)
         'Copy the Transformation Matrix
-        Dim Xcopy As Matrix = X.Clone
+        Dim inverseMatrix As Matrix = viewMatrix.Clone
         Dim ptNew As Point
 
         Try
             'Invert the copied matrix
-            Xcopy.Invert()
+            inverseMatrix.Invert()
             'Apply the inverted transform to the points contained in the data array
             'The result is contained in the array named mpt passed as the reference 
             'parameter 
-            Xcopy.TransformPoints(mpt)
+            inverseMatrix.TransformPoints(mpt)
 
             ptNew = New Point(mpt(0).X, mpt(0).Y)
 
@@ -907,7 +907,7 @@ Public Class Diagram_Interface
             Loop
             MsgBox("Error transforming point: " & errStr, MsgBoxStyle.Critical)
         End Try
-        Xcopy.Dispose()
+        inverseMatrix.Dispose()
 
         Return ptNew
 
@@ -950,11 +950,11 @@ Public Class Diagram_Interface
                     mPicture.SelectedElement.Value.Y1 -= CInt(eSquare / 2)
                 End If
             Else
-                ' X.Elements(0) is the horizontal scale of the view matrix. Between 0.3 and 3.4
+                ' viewMatrix.Elements(0) is the horizontal scale of the view matrix. Between 0.3 and 3.4
                 ' both directions are allowed, below 0.3 only zooming in, above 3.4 only zooming
                 ' out. Starting from 1.0, five zoom-ins give 3.05, a sixth gives 3.81, and a
                 ' seventh is refused.
-                If (X.Elements(0) > 0.3 And X.Elements(0) < 3.4) Or (X.Elements(0) < 0.3 And e.Delta > 0) Or (X.Elements(0) > 3.4 And e.Delta < 0) Then
+                If (viewMatrix.Elements(0) > 0.3 And viewMatrix.Elements(0) < 3.4) Or (viewMatrix.Elements(0) < 0.3 And e.Delta > 0) Or (viewMatrix.Elements(0) > 3.4 And e.Delta < 0) Then
 
                     If e.Delta > 0 Then
                         ' 1.25 and 0.8 are reciprocals, so one step in followed by one step out
@@ -964,9 +964,9 @@ Public Class Diagram_Interface
                         scale = 0.8D
                     End If
 
-                    ' Appending the scale enlarges everything already in X. Paint and
-                    ' TransformPoint both read X, so drawing and hit-testing stay in step.
-                    X.Scale(CSng(scale), CSng(scale), MatrixOrder.Append)
+                    ' Appending the scale enlarges everything already in viewMatrix. Paint and
+                    ' TransformPoint both read viewMatrix, so drawing and hit-testing stay in step.
+                    viewMatrix.Scale(CSng(scale), CSng(scale), MatrixOrder.Append)
                     ' Control.Scale also scales the canvas location, so the canvas is pinned back
                     ' to the panel's top-left corner afterwards.
                     picCanvas.Scale(New SizeF(CSng(scale), CSng(scale)))
@@ -1003,11 +1003,11 @@ Public Class Diagram_Interface
                 mPicture.ShiftX(pt(0))
                 mPicture.ShiftY(pt(1))
                 picCanvas.Invalidate()
-                ' The far corner is computed in drawing units and passed through X, so the canvas
+                ' The far corner is computed in drawing units and passed through viewMatrix, so the canvas
                 ' size follows the zoom. For example, a corner at (800, 600) at scale 1.25 gives a
                 ' 1000 x 750 canvas.
                 farCorner = New PointF() {New PointF(CSng(pt(2) + pt(4) - pt(0)), CSng(pt(3) + pt(5) - pt(1)))}
-                X.TransformPoints(farCorner)
+                viewMatrix.TransformPoints(farCorner)
                 picCanvas.Size = New Size(CInt(farCorner(0).X), CInt(farCorner(0).Y))
 
             End If

@@ -100,7 +100,7 @@ Imports OCDb.BO
     Public MustOverride Sub Cut(ByRef target As EntityItem)
     Public MustOverride Function FindBranch(ByVal index As PicElm, ByVal br As Branch) As Branch
 
-    Public MustOverride Sub Draw(ByVal g As Graphics, ByVal X As Drawing2D.Matrix)
+    Public MustOverride Sub Draw(ByVal g As Graphics, ByVal viewMatrix As Drawing2D.Matrix)
 
     Public MustOverride Sub SelectObjectAt(ByVal x As Integer, ByVal y As Integer)
 

@@ -523,7 +523,7 @@ Public Class Picture_FFBD
         End Try
     End Function
 
-    Public Overrides Sub Draw(g As Graphics, X As Drawing2D.Matrix)
+    Public Overrides Sub Draw(g As Graphics, viewMatrix As Drawing2D.Matrix)
 
         ' detailed design diagram drawing engine only draws ffbd - since it contains the actions and their states
         Dim ent As EntityItem = elements.Head
@@ -537,7 +537,7 @@ Public Class Picture_FFBD
 
             g.SmoothingMode = Drawing2D.SmoothingMode.HighQuality
 
-            g.MultiplyTransform(X, Drawing2D.MatrixOrder.Append)
+            g.MultiplyTransform(viewMatrix, Drawing2D.MatrixOrder.Append)
 
             If showData Then
                 For Each dat As DataItem In data

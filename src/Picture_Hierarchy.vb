@@ -32,7 +32,7 @@ Imports OCDb.BO
         End Try
     End Function
 
-    Public Overrides Sub Draw(ByVal g As System.Drawing.Graphics, ByVal X As System.Drawing.Drawing2D.Matrix)
+    Public Overrides Sub Draw(ByVal g As System.Drawing.Graphics, ByVal viewMatrix As System.Drawing.Drawing2D.Matrix)
         Dim curElm As EntityItem = elements.Head
 
         Try
@@ -41,7 +41,7 @@ Imports OCDb.BO
 
 
             '' set the transform matrix for the graphics context.
-            g.MultiplyTransform(X, Drawing2D.MatrixOrder.Append)
+            g.MultiplyTransform(viewMatrix, Drawing2D.MatrixOrder.Append)
 
             Do While curElm IsNot Nothing
                 If showUID Then curElm.Value.displayUID = True Else curElm.Value.displayUID = False

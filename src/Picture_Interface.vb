@@ -206,7 +206,7 @@ Imports System.Runtime.Serialization.Formatters.Binary
 
     End Function
 
-    Public Overrides Sub Draw(ByVal g As Graphics, ByVal X As Drawing2D.Matrix)
+    Public Overrides Sub Draw(ByVal g As Graphics, ByVal viewMatrix As Drawing2D.Matrix)
         Dim curElm As EntityItem
         Dim myConnect As PicConnection
 
@@ -219,7 +219,7 @@ Imports System.Runtime.Serialization.Formatters.Binary
 
 
             '' set the transform matrix for the graphics context.
-            g.MultiplyTransform(X, Drawing2D.MatrixOrder.Append)
+            g.MultiplyTransform(viewMatrix, Drawing2D.MatrixOrder.Append)
 
 
             ' Draw the connections first.

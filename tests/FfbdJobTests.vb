@@ -348,7 +348,7 @@ Public Class FfbdJobTests
             dg.RefreshDiagramToolStripMenuItem.PerformClick()
             Assert.Equal({"1:1.1>1.2", "2:1.2>1.3", "3:>1.1"}, flows())   ' the refreshes add no copies
 
-            Dim zoom = Function() CType(GetType(Diagram_FFBD).GetField("X", Hidden).GetValue(dg), Drawing2D.Matrix).Elements(0)
+            Dim zoom = Function() CType(GetType(Diagram_FFBD).GetField("viewMatrix", Hidden).GetValue(dg), Drawing2D.Matrix).Elements(0)
             Dim width = dg.picCanvas.Width
             dg.ZoomInToolStripMenuItem.PerformClick()
             Assert.Equal(1.25F, zoom())

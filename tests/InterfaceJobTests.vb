@@ -208,7 +208,7 @@ Public Class InterfaceJobTests
             d.ShowUIDToolStripMenuItem.PerformClick()
             Assert.True(Pic(d).showUID)
 
-            Dim scale = Function() CType(GetType(Diagram_Interface).GetField("X", NP).GetValue(d), Drawing2D.Matrix).Elements(0)
+            Dim scale = Function() CType(GetType(Diagram_Interface).GetField("viewMatrix", NP).GetValue(d), Drawing2D.Matrix).Elements(0)
             Keys(d, System.Windows.Forms.Keys.Z Or System.Windows.Forms.Keys.Control)
             Assert.Equal(1.25F, scale())
             Mouse(d.Panel1, "OnMouseWheel", 0, 0, -120)
