@@ -37,12 +37,16 @@ Partial Public Class MainForm
         Dim labelText As String
 
         Try
-            ' The old page's controls are disposed once detached, so their handles are freed.
+            ' The old page's controls are disposed once detached, so their handles are freed. That
+            ' waits until the current message has been handled, as a drop-down's own key handling
+            ' may still be running when its choice reloads the page.
             Dim oldControls = SplitContainer2.Panel1.Controls.Cast(Of Control).ToArray()
             SplitContainer2.Panel1.Controls.Clear()
-            For Each oldControl As Control In oldControls
-                oldControl.Dispose()
-            Next
+            BeginInvoke(New MethodInvoker(Sub()
+                                              For Each oldControl As Control In oldControls
+                                                  oldControl.Dispose()
+                                              Next
+                                          End Sub))
             For Each key As String In currentObject.properties.Keys
 
                 If IsValid(key) = True Then

@@ -129,6 +129,7 @@ Public Class PropertyPageJobTests
             Dim oldOwner = Page(f, "cmbOwner")
             CType(oldOwner, ComboBox).SelectedItem = "Alice"
             Assert.Equal("Alice", Stored("cmbOwner"))
+            Application.DoEvents()
             Assert.True(oldName.IsDisposed)
             Assert.True(oldOwner.IsDisposed)
 
@@ -141,6 +142,17 @@ Public Class PropertyPageJobTests
             owner.SelectedItem = "Bob"
             Assert.Equal("Bob", Stored("cmbOwner"))
             Assert.Equal(1, picked)
+
+            ' A pick with the keys in the open list reloads the page while the box still handles the
+            ' key, so the box is disposed only once that key is handled (issue 41).
+            owner = CType(Page(f, "cmbOwner"), ComboBox)
+            owner.DroppedDown = True
+            Raise(owner, "OnKeyDown", New KeyEventArgs(Keys.Up))
+            Raise(owner, "OnKeyDown", New KeyEventArgs(Keys.Enter))
+            Assert.Equal("Alice", Stored("cmbOwner"))
+            Application.DoEvents()
+            Assert.True(owner.IsDisposed)
+            Assert.Equal("Alice", CType(Page(f, "cmbOwner"), ComboBox).SelectedItem)
 
             ' So does the category node's heading, which takes the page's place.
             Dim oldNumber = Page(f, "txtNumber")
