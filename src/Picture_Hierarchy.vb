@@ -157,7 +157,7 @@ Imports OCDb.BO
                             curElm.Value.X1 = (firstChildX + lastChildX) / 2
 
                             ' but we must shift everything to the right if the new position overlaps the prior unit
-                            If curElm.Value.X1 < curElm.PrevItem.Value.X1 + curElm.PrevItem.Value.width And curElm.Value.X1 <> 0 Then
+                            If curElm.Value.X1 < curElm.PrevItem.Value.X1 + curElm.PrevItem.Value.width Then
                                 Dim shift As Integer = CInt(curElm.Value.square - (curElm.Value.X1 - curElm.PrevItem.Value.X1))
                                 curElm.Value.X1 += shift
                                 ShiftChildren(levels, lastnum + 1, CType(curElm.Value, PicEntity_H).nodeTag, shift)

@@ -8,12 +8,13 @@ Imports OCDb.App
 Public Class HierarchyJobTests
 
     ''' <summary>System item 1 with a branch six levels deep (1.1 … 1.1.1.1.1.1) and 1.2 with child 1.2.1,
-    ''' beside item 2 with the leaf 2.1 and 2.2, whose children 2.2.1 and 2.2.2 have a child each; MainForm
-    ''' shown; Show Hierarchy on item 1. Returns the diagram.</summary>
+    ''' beside item 2 with the leaf 2.1 and 2.2, whose children 2.2.1 and 2.2.2 have a child each, and item 3
+    ''' with the leaf 3.1 and 3.2, whose only child is 3.2.1; MainForm shown; Show Hierarchy on item 1.
+    ''' Returns the diagram.</summary>
     Private Shared Function Open(ByRef f As MainForm) As Diagram_Hierarchy
         TestApp.OpenProject(True, "System")
         TestApp.AddItems(Main.frmProjectSelect.projectName.cnString, "System", "1", "1.1", "1.1.1", "1.1.1.1", "1.1.1.1.1", "1.1.1.1.1.1", "1.2", "1.2.1",
-                         "2", "2.1", "2.2", "2.2.1", "2.2.1.1", "2.2.2", "2.2.2.1")
+                         "2", "2.1", "2.2", "2.2.1", "2.2.1.1", "2.2.2", "2.2.2.1", "3", "3.1", "3.2", "3.2.1")
         f = TestApp.ShowMainForm()
         Dim system = f.treeCapability.Nodes(0).Nodes(0)
         f.treeCapability.SelectedNode = system
@@ -64,6 +65,10 @@ Public Class HierarchyJobTests
             ' 2.2 overlaps the leaf 2.1 and is shifted right with all below it, each box once
             d = Show(f, "2")
             Assert.Equal({"50", "0 | 100", "50 | 150", "50 | 150"}, Rows(d, Function(h) CStr(h.X1)))
+
+            ' 3.2, centred at 0 over its only child, is shifted right of the leaf 3.1 too (issue 42)
+            d = Show(f, "3")
+            Assert.Equal({"50", "0 | 100", "100"}, Rows(d, Function(h) CStr(h.X1)))
         Finally
             InterfaceJobTests.Done(f)
         End Try
